@@ -8,7 +8,7 @@ Imports System.Net 'IPAdress,Dns,IpHostEntry,IpEndPoint
 Imports System.Xml 'XmlDocument、XmlElement、XmlTextWriter
 Imports System.Security.Cryptography
 Public Module Module1
-    Dim ProgPath = "C:\BRANONIA\NHIEII" '~~~Prog Path
+    Dim ProgPath = "C:\NHI\NHIEII" '~~~Prog Path
     Dim CfgFile As String = "C:\BRANONIA\NHIEII\BRANONIA_EII\BRANONIA_Config.XML"
     ''' <summary>
     ''' The list includes this process, so an upper bound above zero means at least two processes

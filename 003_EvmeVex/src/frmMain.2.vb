@@ -11,26 +11,6 @@ Imports System.Data.OleDb
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private WithEvents P As PipeListener
-
-    ''' <summary>
-    ''' Aliases are used by name elsewhere (狀態 in RowFilter, 更新時間 in sorting), so renaming one must
-    ''' be matched there. Sizes join two fields: DataGSize 2 and DataSize 500 give 2000000500. Only
-    ''' detail rows with JobStatus 'A00' are joined.
-    ''' </summary>
-    Public Const SELECT_ALL As String = "Select sHospID as 機構代碼,sSAMID as 安全模組, EIICode as 作業序號,sTypeCode as 類別,sPackName as 檔名, " & _
-                                        "nhi_eii_log_m.JobId as 執行編號,nhi_eii_jobstatus_desc.Description as 狀態,format(RunDT, 'yy/mm/dd hh:mm:ss') as 預計執行日期,format(UpdateDT, 'mm/dd hh:mm:ss') as 更新時間,str((DataGSize*1000000000)+DataSize) as 檔案大小,str((UploadGsize*1000000000)+Uploadsize) as 已傳送 from nhi_eii_log_m,nhi_eii_log_d,nhi_eii_jobstatus_desc " & _
-                                        "where nhi_eii_log_d.JobStatus = 'A00' And nhi_eii_log_m.JobId = nhi_eii_log_d.JobId And nhi_eii_jobstatus_desc.jobStatus = nhi_eii_log_m.JobStatus order by RunDT desc"
-
-    ''' <summary>
-    ''' Same columns as SELECT_ALL, but leaves out jobs whose master status is 'A99'.
-    ''' </summary>
-    Public Const SELECT_NOT_COMPLETED As String = "Select sHospID as 機構代碼,sSAMID as 安全模組, EIICode as 作業序號,sTypeCode as 類別,sPackName as 檔名," & _
-                                                  "nhi_eii_log_m.JobId as 執行編號,nhi_eii_jobstatus_desc.Description as 狀態,format(RunDT, 'yy/mm/dd hh:mm:ss') as 預計執行日期,format(UpdateDT, 'mm/dd hh:mm:ss') as 更新時間,str((DataGSize*1000000000)+DataSize) as 檔案大小,str((UploadGsize*1000000000)+Uploadsize) as 已傳送 from nhi_eii_log_m,nhi_eii_log_d,nhi_eii_jobstatus_desc " & _
-                                                  "where nhi_eii_log_m.JobStatus <> 'A99' And nhi_eii_log_d.JobStatus = 'A00' And nhi_eii_log_m.JobId = nhi_eii_log_d.JobId And nhi_eii_jobstatus_desc.jobStatus = nhi_eii_log_m.JobStatus order by RunDT desc"
-
-    Public Declare Sub Sleep Lib "Kernel32.dll" (ByVal Interval As Long)
-
     ''' <summary>
     ''' Edits FileBuffer in place, so FileBuffer must already hold the config text. Returns "" on
     ''' success. Returns the end tag, leaving the buffer unchanged, when that tag is missing or

@@ -11,7 +11,6 @@ Partial Public Class frmMain
 
     'Function Declaration
 
-    Declare Sub Sleep Lib "Kernel32.dll" (ByVal Interval As Long)
 
     ''' <summary>
     ''' Deletes dated logs from six months ago backwards, one day per pass, over 1000 days; newer

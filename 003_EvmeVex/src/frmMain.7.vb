@@ -5,7 +5,6 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
     '****************************Rebuild MDB Start****************************
-    Private Delegate Sub UpdateUICallBack(ByVal newText As String, ByVal c As System.Windows.Forms.Control)
     Private Delegate Sub iHandleClient(ByVal ClientStream As System.IO.Stream)
     Private Delegate Sub iWriteJobID(ByVal sStr As String)
 
@@ -20,8 +19,8 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Copies every job whose status is not A99, with all of its detail rows, from the backup file
-    ''' SrcName into DestName. Both files must already hold the BRANONIA_EII_LOG_M and
-    ''' BRANONIA_EII_LOG_D tables. The connections are opened before the Try, so an open failure
+    ''' SrcName into DestName. Both files must already hold the NHI_EII_LOG_M and
+    ''' NHI_EII_LOG_D tables. The connections are opened before the Try, so an open failure
     ''' goes back to the caller.
     ''' </summary>
     Private Sub Rebuild_mdb_job(ByVal SrcName As String, ByVal DestName As String)
@@ -59,7 +58,7 @@ Partial Public Class frmMain
         Try
             ' A null UPLOADSIZE becomes 0 because the value is written unquoted into the INSERT
             ' below.
-            dbs_selectM = "SELECT JOBID,EIICODE,JOBSTATUS,JOBTYPE,BackFileName,RUNDT,APNAME,USERID,CREATEDT,UPDATEDT,IIf(IsNull(UPLOADSIZE),0,UPLOADSIZE),UPLOADGSIZE,sPackName,sHospID,sSAMID,sTypeCode FROM BRANONIA_EII_LOG_M where JobStatus<>'A99'"
+            dbs_selectM = "SELECT JOBID,EIICODE,JOBSTATUS,JOBTYPE,BackFileName,RUNDT,APNAME,USERID,CREATEDT,UPDATEDT,IIf(IsNull(UPLOADSIZE),0,UPLOADSIZE),UPLOADGSIZE,sPackName,sHospID,sSAMID,sTypeCode FROM NHI_EII_LOG_M where JobStatus<>'A99'"
             Cmdj.CommandText = dbs_selectM
             OLDJOB_M = Cmdj.Execute()
             While Not OLDJOB_M.EOF
@@ -71,7 +70,7 @@ Partial Public Class frmMain
                 updateDT = OLDJOB_M.Fields(9).Value
                 datasize = OLDJOB_M.Fields(10).Value.ToString
                 datagsize = OLDJOB_M.Fields(11).Value.ToString
-                dbs_insert = "INSERT INTO BRANONIA_EII_LOG_M (JOBID,EIICODE,JOBSTATUS,JOBTYPE,BackFileName,RUNDT,APNAME,USERID,CREATEDT,UPDATEDT,UPLOADSIZE,UPLOADGSIZE,sPackName,sHospID,sSAMID,sTypeCode) VALUES ( '" & SqlText(OLDJOB_M.Fields(0).Value) & "','" & SqlText(OLDJOB_M.Fields(1).Value) & "','" & SqlText(OLDJOB_M.Fields(2).Value) & "','" & SqlText(OLDJOB_M.Fields(3).Value) & "','" & SqlText(OLDJOB_M.Fields(4).Value) & "','"
+                dbs_insert = "INSERT INTO NHI_EII_LOG_M (JOBID,EIICODE,JOBSTATUS,JOBTYPE,BackFileName,RUNDT,APNAME,USERID,CREATEDT,UPDATEDT,UPLOADSIZE,UPLOADGSIZE,sPackName,sHospID,sSAMID,sTypeCode) VALUES ( '" & SqlText(OLDJOB_M.Fields(0).Value) & "','" & SqlText(OLDJOB_M.Fields(1).Value) & "','" & SqlText(OLDJOB_M.Fields(2).Value) & "','" & SqlText(OLDJOB_M.Fields(3).Value) & "','" & SqlText(OLDJOB_M.Fields(4).Value) & "','"
                 ' Every date column in both tables is written with the same yyyy/MM/dd HH:mm:ss
                 ' text inside quotes.
                 dbs_insert = dbs_insert & RUNDT.ToString("yyyy/MM/dd HH:mm:ss") & "','" & SqlText(OLDJOB_M.Fields(6).Value) & "','" & SqlText(OLDJOB_M.Fields(7).Value) & "','"
@@ -87,14 +86,14 @@ Partial Public Class frmMain
                 ODCount = ODCount + 1
                 ' The detail rows are read through a second command on the old connection while
                 ' the master recordset is still open.
-                dbs_selectD = "SELECT JOBID,JOBSTATUS,LOGDT,DATASIZE,DATAGSIZE,REMARK FROM BRANONIA_EII_LOG_D WHERE JOBID = '" & SqlText(JOBID) & "'"
+                dbs_selectD = "SELECT JOBID,JOBSTATUS,LOGDT,DATASIZE,DATAGSIZE,REMARK FROM NHI_EII_LOG_D WHERE JOBID = '" & SqlText(JOBID) & "'"
                 Cmdm.CommandText = dbs_selectD
                 OLDJOB_D = Cmdm.Execute()
                 While Not OLDJOB_D.EOF
                     logdetailDT = OLDJOB_D.Fields(2).Value
                     data_size = OLDJOB_D.Fields(3).Value.ToString
                     dataG_size = OLDJOB_D.Fields(4).Value.ToString
-                    InsertDB = "INSERT INTO BRANONIA_EII_LOG_D (JOBID,JOBSTATUS,LOGDT,DATASIZE,DATAGSIZE,REMARK) VALUES ('" & SqlText(OLDJOB_D.Fields(0).Value) & "','" & SqlText(OLDJOB_D.Fields(1).Value) & "','" & logdetailDT.ToString("yyyy/MM/dd HH:mm:ss") & "'," & data_size & "," & dataG_size & ",'" & SqlText(OLDJOB_D.Fields(5).Value) & "')"
+                    InsertDB = "INSERT INTO NHI_EII_LOG_D (JOBID,JOBSTATUS,LOGDT,DATASIZE,DATAGSIZE,REMARK) VALUES ('" & SqlText(OLDJOB_D.Fields(0).Value) & "','" & SqlText(OLDJOB_D.Fields(1).Value) & "','" & logdetailDT.ToString("yyyy/MM/dd HH:mm:ss") & "'," & data_size & "," & dataG_size & ",'" & SqlText(OLDJOB_D.Fields(5).Value) & "')"
                     Cmdo.CommandText = InsertDB
                     Cmdo.Execute()
                     MDCount = MDCount + 1
@@ -107,7 +106,7 @@ Partial Public Class frmMain
             MsgBox(ex.ToString)
             WriteLog(ex.ToString)
         End Try
-        WriteLog("Rebuild_mdb_job BRANONIA_EII_LOG_M:" & ODCount.ToString & ", BRANONIA_EII_LOG_D:" & MDCount.ToString)
+        WriteLog("Rebuild_mdb_job NHI_EII_LOG_M:" & ODCount.ToString & ", NHI_EII_LOG_D:" & MDCount.ToString)
         MsgBox("重置資料庫，從備份檔" & SrcName & "轉換到" & DestName & "。主要資料:" & ODCount.ToString & "筆，Detail:" & MDCount.ToString & "筆。")
         oldConnn.Close()
         oldConnn = Nothing
@@ -149,8 +148,8 @@ Partial Public Class frmMain
             ' The stamp has 14 digits down to the second, so two runs within the same second would
             ' pick the same backup name.
             timestr = Date.Now.ToString("yyyyMMddHHmmss")
-            mdbPath2 = mdbPath + "BRANONIA_EII.mdb"
-            oldName = "BRANONIA_EII." + timestr + ".bak.mdb"
+            mdbPath2 = mdbPath + "NHI_EII.mdb"
+            oldName = "NHI_EII." + timestr + ".bak.mdb"
             Try
                 ' RenameFile takes a bare file name, so the backup stays in mdbPath. If another
                 ' program holds the file, this fails and control goes straight to the restart.
@@ -164,7 +163,7 @@ Partial Public Class frmMain
             Label7.Text = "備份資料至" & oldName
             Try
                 Dim Service As New System.ServiceProcess.ServiceController("NHIEIIService")
-                ' The six-second run is what lets the service create a fresh BRANONIA_EII.mdb at
+                ' The six-second run is what lets the service create a fresh NHI_EII.mdb at
                 ' mdbPath2, and the copy below needs that file and its tables.
                 Service.Start()
                 System.Threading.Thread.Sleep(6000)
