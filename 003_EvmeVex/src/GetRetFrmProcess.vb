@@ -15,7 +15,7 @@ Module ProcessExchange
         listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         listener.Start()
         Try
-            Process.Start(IO.Path.Combine(Application.StartupPath, name & "App.exe"))
+            Process.Start(IO.Path.Combine(IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location), name & "App.exe"))
             Dim waited As Stopwatch = Stopwatch.StartNew
             While Not listener.Pending
                 If waited.Elapsed.TotalSeconds > 30 Then Throw New TimeoutException(name & "App.exe did not connect to 127.0.0.1:11000")
