@@ -402,6 +402,8 @@ Partial Public Class frmMain
         Save_Cfg_Xml()
 
         uploadpath = TextBox4.Text
+        port = EII_Reader_Port
+        path = EII_ReaderDll_Path
 
         '-----------------------------------------------------
         ReStartNHIEIIService()

@@ -13,7 +13,7 @@ Namespace ADODB
         End Sub
 
         Public Function Execute(commandText As String) As Recordset
-            Using cmd As New SqliteCommand(commandText, Db)
+            Using cmd As SqliteCommand = JetEngine.NewCommand(Db, commandText)
                 Return New Recordset(cmd)
             End Using
         End Function

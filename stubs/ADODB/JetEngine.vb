@@ -45,8 +45,9 @@ Namespace ADODB
             Return value
         End Function
 
+        ''' <summary>A command on the SQL as Access reads it: IsNull(x), a keyword to SQLite, calls JetIsNull.</summary>
         Public Shared Function NewCommand(conn As SqliteConnection, sql As String, ParamArray values() As Object) As SqliteCommand
-            Dim cmd As New SqliteCommand(sql, conn)
+            Dim cmd As New SqliteCommand(Text.RegularExpressions.Regex.Replace(sql, "\bIsNull\s*\(", "JetIsNull(", Text.RegularExpressions.RegexOptions.IgnoreCase), conn)
             For Each value As Object In values
                 cmd.Parameters.Add(New SqliteParameter With {.Value = ToDbValue(value)})
             Next
@@ -125,7 +126,7 @@ Namespace ADODB
         End Function
     End Class
 
-    <SqliteFunction(Name:="IsNull", Arguments:=1, FuncType:=FunctionType.Scalar)>
+    <SqliteFunction(Name:="JetIsNull", Arguments:=1, FuncType:=FunctionType.Scalar)>
     Friend Class IsNullFunction
         Inherits SqliteFunction
         Public Overrides Function Invoke(args() As Object) As Object

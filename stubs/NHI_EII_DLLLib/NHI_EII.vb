@@ -55,12 +55,13 @@ Namespace NHI_EII_DLLLib
             End Using
         End Function
 
+        ''' <summary>"0" once started, else the service manager's error code (1056: already running).</summary>
         Public Function EIIServiceStart() As String
             Dim info As New ProcessStartInfo("sc.exe", "start NHIEIIService") With {.UseShellExecute = False, .RedirectStandardOutput = True}
             Using sc As Process = Process.Start(info)
-                sc.StandardOutput.ReadToEnd()
+                Dim failed As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(sc.StandardOutput.ReadToEnd(), "FAILED (\d+)")
                 sc.WaitForExit()
-                Return sc.ExitCode.ToString
+                Return If(failed.Success, failed.Groups(1).Value, "0")
             End Using
         End Function
 
