@@ -11,7 +11,6 @@ Namespace SevenZip
 
     Public Enum OutArchiveFormat
         SevenZip
-        Zip
     End Enum
 
     Public Class SevenZipCompressor
@@ -42,7 +41,7 @@ Namespace SevenZip
         End Sub
 
         Private Sub Run(archive As String, names As IEnumerable(Of String), workingDirectory As String)
-            Dim arguments As New List(Of String) From {"a", If(ArchiveFormat = OutArchiveFormat.Zip, "-tzip", "-t7z"), "-y"}
+            Dim arguments As New List(Of String) From {"a", "-t7z", "-y"}
             If Not String.IsNullOrEmpty(TempFolderPath) Then arguments.Add("-w" & TempFolderPath)
             arguments.Add(archive)
             arguments.Add("--")
