@@ -66,8 +66,8 @@ Public Class NHI_CAB_LIB
                 Return "檔案名稱不正確(" & newName & ")"
             End If
             ' File.Copy without overwrite throws if the target exists, so a leftover file with the
-            ' same name is removed first.
-            If IO.File.Exists(NewfilePath) Then
+            ' same name, other than the caller's own file, is removed first.
+            If IO.File.Exists(NewfilePath) AndAlso NewfilePath <> file Then
                 IO.File.Delete(NewfilePath)
             End If
             ' Under Option Compare Text this comparison ignores case.

@@ -38,6 +38,15 @@ Public Class UploadTests
     End Sub
 
     <Fact>
+    Public Sub FileUploadSendsAFileAlreadyAtItsTempNameInPlace()
+        Dim name As String = "SAME_" & Guid.NewGuid.ToString("N")
+        IO.File.WriteAllText(temp & name & ".xml", "<same>kept</same>")
+        Assert.Equal("0", cab.fileUpload(temp & name & ".xml", name, "01"))
+        Assert.Equal("<same>kept</same>", IO.File.ReadAllText(temp & name & ".xml"))
+        Assert.Equal("A00|17", Queued(name & ".xml"))
+    End Sub
+
+    <Fact>
     Public Sub CabUploadPacksFolderWholeAndFilesUnderTheirNames()
         Dim name As String = "N3_" & Guid.NewGuid.ToString("N")
         Assert.Equal("0", cab.cabUpload(3, Src("study/DICOMDIR") & "," & Src("a.xml") & "," & Src("b.pdf"), "DICOMDIR,X1.xml,X2.pdf", name, "02"))
