@@ -160,7 +160,13 @@ Public Class NHI_CAB_LIB
             '將檔案裝入CAB檔內
             For i = 0 To dicomdiirlist_temp.Count - 1
                 WriteLog("Pack " & i & " start")
-                cab.Pack(IO.Path.GetDirectoryName(dicomdiirlist_temp.Item(i)), True, CompressionLevel.Max, Nothing)
+                ' Each Pack or PackFiles call creates the cabinet anew, so the folder's files join
+                ' the lists under their paths in the folder and are packed in one call below.
+                Dim dicomFolder As String = IO.Path.GetDirectoryName(dicomdiirlist_temp.Item(i))
+                For Each dicomFile As String In IO.Directory.GetFiles(dicomFolder, "*", IO.SearchOption.AllDirectories)
+                    filelist_temp.Add(dicomFile)
+                    namelist_temp.Add(dicomFile.Substring(dicomFolder.Length + 1))
+                Next
                 ' The DICOMDIR entry leaves both lists because its folder is packed whole.
                 ' List.Remove deletes only the first equal value.
                 filelist_temp.Remove(dicomdiirlist_temp.Item(i))

@@ -1,5 +1,5 @@
-' Stand-in for the cabinet library's CabInfo: hands on to gcab. The entries added so far are kept
-' here, and each call writes the whole cabinet again, since gcab creates a cabinet in one go.
+' Stand-in for the cabinet library's CabInfo: hands on to gcab. As in the library, each Pack or
+' PackFiles call creates the cabinet anew with only the files of that call.
 
 Imports System.IO
 
@@ -8,9 +8,6 @@ Namespace Microsoft.Deployment.Compression.Cab
     Public Class CabInfo
 
         Private ReadOnly cabPath As String
-        ' Stored name -> source file, in the order added. Names compare without case, as in a cabinet.
-        Private ReadOnly entries As New List(Of KeyValuePair(Of String, String))
-        Private compress As Boolean = False
 
         Public Sub New(path As String)
             cabPath = IO.Path.GetFullPath(path)
@@ -24,7 +21,7 @@ Namespace Microsoft.Deployment.Compression.Cab
             For Each source As String In Directory.GetFiles(root, "*", scope)
                 added.Add(New KeyValuePair(Of String, String)(source.Substring(root.Length + 1), source))
             Next
-            AddAndWrite(added, compLevel <> CompressionLevel.None)
+            Create(added, compLevel <> CompressionLevel.None)
         End Sub
 
         ' Packs sourceFileNames(i) under the name fileNames(i); with no sourceDirectory the source
@@ -39,22 +36,19 @@ Namespace Microsoft.Deployment.Compression.Cab
                 If sourceDirectory IsNot Nothing Then source = Path.Combine(sourceDirectory, source)
                 added.Add(New KeyValuePair(Of String, String)(fileNames(i), source))
             Next
-            AddAndWrite(added, True)
+            Create(added, True)
         End Sub
 
-        Private Sub AddAndWrite(added As List(Of KeyValuePair(Of String, String)), compressAdded As Boolean)
-            Dim names As New HashSet(Of String)(entries.Select(Function(e) e.Key), StringComparer.OrdinalIgnoreCase)
+        ' Entries are stored name -> source file. Names compare without case, as in a cabinet.
+        Private Sub Create(added As List(Of KeyValuePair(Of String, String)), useCompression As Boolean)
+            Dim names As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
             For Each entry In added
                 If Not names.Add(entry.Key) Then
                     ' The zh-TW framework message for a repeated key: the caller matches this text.
                     Throw New ArgumentException("已經加入含有相同索引鍵的項目。")
                 End If
             Next
-            Dim all As New List(Of KeyValuePair(Of String, String))(entries)
-            all.AddRange(added)
-            Write(all, compress OrElse compressAdded)
-            entries.AddRange(added)
-            compress = compress OrElse compressAdded
+            Write(added, useCompression)
         End Sub
 
         ' Copies the sources under their stored names into a staging folder and runs gcab there.
