@@ -21,6 +21,8 @@ Public Class Form1
             sender1.Connect(localEndPoint)
         Catch ex As Exception
             MsgBox(ex.Message)
+            sender1.Close()
+            Exit Sub
         End Try
         Dim data() As Byte
 
@@ -62,6 +64,7 @@ Public Class Form1
             Dim accept As Byte() = System.Text.Encoding.Unicode.GetBytes(strResult)
             intI = sender1.Send(accept)
         End If
+        sender1.Close()
 
     End Sub
 

@@ -76,4 +76,35 @@ Public Class Form1ExchangeTests
         Assert.Matches("^NHI_[0-9A-F]+$", jobId)
         Assert.Equal("Download|NHI_Download 2024", WorkFolder.Query("SELECT m.JobType||'|'||d.Remark FROM NHI_EII_LOG_M m JOIN NHI_EII_LOG_D d ON d.JobId=m.JobId WHERE m.JobId='" & jobId & "'"))
     End Sub
+    <Fact>
+    Public Sub WithNoPeerTheErrorIsShownAndTheFormStillOpens()
+        Dim failure As Exception = Nothing
+        Dim messages As Integer = 0
+        Dim ui As New Thread(Sub()
+                                 ' Closes the error box that Form1 shows, as a user would.
+                                 Dim closer As New Windows.Forms.Timer With {.Interval = 200}
+                                 AddHandler closer.Tick, Sub()
+                                                             For Each box As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(f) TypeOf f IsNot SendAApp.Form1).ToList()
+                                                                 messages += 1
+                                                                 box.Close()
+                                                             Next
+                                                         End Sub
+                                 closer.Start()
+                                 Try
+                                     Using form As New SendAApp.Form1
+                                         AddHandler form.Shown, Sub() form.Close()
+                                         form.ShowDialog()
+                                     End Using
+                                 Catch ex As Exception
+                                     failure = ex
+                                 End Try
+                                 closer.Stop()
+                             End Sub)
+        ui.IsBackground = True
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        Assert.True(ui.Join(30000), "Form1 did not close")
+        Assert.Null(failure)
+        Assert.Equal(1, messages)
+    End Sub
 End Class
