@@ -40,7 +40,7 @@ Friend NotInheritable Class NativeMethods
     ' Nonzero when a client connected.
     <Global.System.Runtime.InteropServices.DllImport(Kernel32, SetLastError:=True)>
     Friend Shared Function ConnectNamedPipe(ByVal hNamedPipe As Global.System.IntPtr,
-            ByRef lpOverlapped As Global.System.Threading.NativeOverlapped) As Integer
+            ByVal lpOverlapped As Global.System.IntPtr) As Integer
     End Function
 
     <Global.System.Runtime.InteropServices.DllImport(Kernel32, SetLastError:=True)>
@@ -49,7 +49,7 @@ Friend NotInheritable Class NativeMethods
 
     <Global.System.Runtime.InteropServices.DllImport(Kernel32, SetLastError:=True)>
     Friend Shared Function GetOverlappedResult(ByVal hFile As Global.System.IntPtr,
-            ByRef lpOverlapped As Global.System.Threading.NativeOverlapped,
+            ByVal lpOverlapped As Global.System.IntPtr,
             ByRef lpNumberOfBytesTransferred As Integer, ByVal bWait As Boolean) As Boolean
     End Function
 

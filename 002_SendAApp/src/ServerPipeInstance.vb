@@ -127,9 +127,10 @@ Implements IDisposable
         '// The result RetVal is set to True when a 
         '// client connects.
         Dim RetVal As Integer
-        ' Blocks the calling thread until a client connects or an error occurs.
+        ' Blocks the calling thread until a client connects or an error occurs. Error 535 means
+        ' the client connected before this call.
         RetVal = NativeMethods.ConnectNamedPipe(Me.Handle.DangerousGetHandle, Nothing)
-        If RetVal = 0 Then
+        If RetVal = 0 AndAlso Err.LastDllError <> 535 Then
             Me.ThrowUnknownException("ConnectNamedPipe")
         End If
     End Sub
@@ -169,14 +170,20 @@ Implements IDisposable
             Select Case Err.LastDllError
                 Case 997
                     Return ao
-                ' The client connected between creation and this call. The event is not signalled
-                ' in this case, so a wait on it would never end and the result is marked
-                ' synchronous instead.
+                ' The client connected between creation and this call. The OS does not signal the
+                ' event in this case, so it is set here for a callback's wait, and the result is
+                ' marked synchronous.
                 Case 535
+                    DirectCast(ao.AsyncWaitHandle, ManualResetEvent).Set()
                     ao.SetCompletedSynchronously()
                     Return ao
                 Case Else
-                    Me.ThrowUnknownException("ConnectNamedPipe")
+                    Try
+                        Me.ThrowUnknownException("ConnectNamedPipe")
+                    Finally
+                        ao.AsyncWaitHandle.Close()
+                        Marshal.FreeHGlobal(ao.Overlapped)
+                    End Try
             End Select
         Else
             ao.SetCompletedSynchronously()
@@ -222,8 +229,9 @@ Implements IDisposable
             '// When I/O operations complete, close the
             '// event object.
             AsyncInfo.AsyncWaitHandle.Close()
-            ' The wait handle is closed at this point, so the same result must not be waited on or
-            ' ended again.
+            Marshal.FreeHGlobal(AsyncInfo.Overlapped)
+            ' The wait handle and the OVERLAPPED are freed at this point, so the same result must not
+            ' be waited on or ended again.
             Return True
         Else
             '// The GetOverlappedResult can return False if
@@ -251,7 +259,8 @@ Implements IDisposable
         '// NativeOverlapped structire used to do async I/O
         '// operations. Contains all necessary information
         '// on the operation to do.
-        Private mOverlapped As NativeOverlapped
+        ' It lives in unmanaged memory, since the OS writes to it while the connect is pending.
+        Private mOverlapped As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(NativeOverlapped)))
 
         '// Event/wait handle signaled when the operation
         '// completes.
@@ -284,8 +293,8 @@ Implements IDisposable
             ' The OS signals completion through this raw handle, so mWaitHandle must stay open
             ' while the connect is pending. A manual-reset event stays signalled after WaitAny, so
             ' later checks still see it.
-            Me.mOverlapped.EventHandle = _
-               Me.mWaitHandle.SafeWaitHandle.DangerousGetHandle()
+            Marshal.StructureToPtr(New NativeOverlapped With {.EventHandle = _
+               Me.mWaitHandle.SafeWaitHandle.DangerousGetHandle()}, Me.mOverlapped, False)
             '// Save the user supplied callback method.
             Me.mCallback = DelegateAsyncCallback
             '// Save the asyn operation state object.
@@ -295,6 +304,9 @@ Implements IDisposable
             '// completes.
             Me.mPipeHandle = PipeHandle
             Dim iws As New iWaitForSignal(AddressOf Me.WaitForSignal)
+            ' Started for a caller's callback. Without one (PipeListener) the caller waits on
+            ' AsyncWaitHandle itself, which this wait would close under it.
+            If DelegateAsyncCallback IsNot Nothing Then iws.BeginInvoke(Nothing, Nothing)
         End Sub
 
         '// Set the CompletedSynchronously to True.
@@ -307,16 +319,15 @@ Implements IDisposable
         '// Used internally to move the offset used
         '// in the NativeOverlapped structure.
         Friend Sub SetOffset(ByVal o As Integer)
-            Me.mOverlapped.OffsetLow = o
+            Marshal.WriteInt32(Me.mOverlapped, Marshal.OffsetOf(GetType(NativeOverlapped), "OffsetLow").ToInt32(), o)
         End Sub
 
-        '// Read-only property returning the 
-        '// NativeOverlapped structure.
+        '// Read-only property returning the address of
+        '// the NativeOverlapped structure.
         Friend ReadOnly Property Overlapped() _
-            As NativeOverlapped
+            As IntPtr
             Get
-                ' NativeOverlapped is a structure, so this returns a copy; changing the copy
-                ' leaves mOverlapped as it was.
+                ' The address of the one OVERLAPPED of this operation, which every call passes.
                 Return Me.mOverlapped
             End Get
         End Property
