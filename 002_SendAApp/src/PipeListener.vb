@@ -85,6 +85,8 @@ Implements IDisposable
         End If
         ' Set before the thread starts so the loop condition holds on its first test.
         Me.mListenning = True
+        ' A stop that ended the last loop through its condition, not its wait, left the event set.
+        Me.mStopEvent.Reset()
         '// Create the listening thread. Set it to
         '// background with Me.ListenningThread.IsBackground = True.
         '// This tells the runtime to abort the thread
@@ -171,6 +173,7 @@ Implements IDisposable
                 Else
                     iae.BeginInvoke(cce, Nothing, Nothing)
                 End If
+                ar = Nothing
             Else
                 ' Slot 1 is replaced each pass with the handle of the current connect.
                 awh(1) = ar.AsyncWaitHandle
@@ -204,10 +207,12 @@ Implements IDisposable
                     Else
                         iae.BeginInvoke(cce, Nothing, Nothing)
                     End If
+                    ar = Nothing
                 End If
             End If
         Loop While Me.mListenning
 
+        ' ar is cleared once its pipe is handed on, so only a pipe that no one got is ended here.
         If ar IsNot Nothing Then
             If Not ar.IsCompleted Then
                 '// Disconnect from the client and
@@ -242,7 +247,11 @@ Implements IDisposable
     Private disposedValue As Boolean = False        ' To detect redundant calls
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
-            '// Currently nothing to dispose here.
+            ' Stops the worker, then releases the events and the hidden control.
+            If Me.mListenning Then Me.StopListenning()
+            Me.mStopEvent.Close()
+            Me.mSyncEvent.Close()
+            Me.ThreadSyncControl.Dispose()
         End If
         Me.disposedValue = True
     End Sub
