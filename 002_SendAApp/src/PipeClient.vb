@@ -70,6 +70,7 @@ Public Class PipeClient
             End If
 
             Dim client As New System.Net.Sockets.TcpClient
+            client.Close()
         End Set
     End Property
     Public Property TimeOut() As UInt16
@@ -136,13 +137,13 @@ Public Class PipeClient
     ' IDisposable
     Private disposedValue As Boolean = False        ' To detect redundant calls
     Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
-        ' disposedValue makes repeated Dispose calls do nothing. The handle is closed before the
-        ' stream.
+        ' disposedValue makes repeated Dispose calls do nothing. The stream is disposed (and
+        ' flushed) before the handle is closed.
         If Not Me.disposedValue Then
             If disposing Then
+                If mStream IsNot Nothing Then mStream.Dispose()
                 ' dispose of the handle
                 mHandle.Close()
-                If mStream IsNot Nothing Then mStream.Dispose()
             End If
 
             ' make sure this is impossible to use again.
