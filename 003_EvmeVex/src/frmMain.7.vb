@@ -21,7 +21,7 @@ Partial Public Class frmMain
     ''' Copies every job whose status is not A99, with all of its detail rows, from the backup file
     ''' SrcName into DestName. Both files must already hold the NHI_EII_LOG_M and
     ''' NHI_EII_LOG_D tables. The connections are opened before the Try, so an open failure
-    ''' goes back to the caller.
+    ''' goes back to the caller, and so does a failed copy, after the counts are shown.
     ''' </summary>
     Private Sub Rebuild_mdb_job(ByVal SrcName As String, ByVal DestName As String)
         Dim newConnn As New ADODB.Connection
@@ -40,6 +40,7 @@ Partial Public Class frmMain
         Dim dataG_size, data_size, logstatus, remark As String
         Dim oldPath, newPath, InsertDB As String
         Dim ODCount, MDCount As Int32
+        Dim copyError As Exception = Nothing
 
         'Build SQL CMD String for OLD.MDB
         oldPath = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & SrcName
@@ -48,7 +49,12 @@ Partial Public Class frmMain
         oldConnn.ConnectionString = oldPath
         oldConnn.Open()
         newConnn.ConnectionString = newPath
-        newConnn.Open()
+        Try
+            newConnn.Open()
+        Catch
+            oldConnn.Close()
+            Throw
+        End Try
         Cmdj.ActiveConnection = oldConnn
         Cmdm.ActiveConnection = oldConnn
         Cmdn.ActiveConnection = newConnn
@@ -56,9 +62,9 @@ Partial Public Class frmMain
         MDCount = 0
         ODCount = 0
         Try
-            ' A null UPLOADSIZE becomes 0 because the value is written unquoted into the INSERT
-            ' below.
-            dbs_selectM = "SELECT JOBID,EIICODE,JOBSTATUS,JOBTYPE,BackFileName,RUNDT,APNAME,USERID,CREATEDT,UPDATEDT,IIf(IsNull(UPLOADSIZE),0,UPLOADSIZE),UPLOADGSIZE,sPackName,sHospID,sSAMID,sTypeCode FROM NHI_EII_LOG_M where JobStatus<>'A99'"
+            ' A null UPLOADSIZE or UPLOADGSIZE becomes 0 because the values are written unquoted
+            ' into the INSERT below; so do the detail sizes.
+            dbs_selectM = "SELECT JOBID,EIICODE,JOBSTATUS,JOBTYPE,BackFileName,RUNDT,APNAME,USERID,CREATEDT,UPDATEDT,IIf(IsNull(UPLOADSIZE),0,UPLOADSIZE),IIf(IsNull(UPLOADGSIZE),0,UPLOADGSIZE),sPackName,sHospID,sSAMID,sTypeCode FROM NHI_EII_LOG_M where JobStatus<>'A99'"
             Cmdj.CommandText = dbs_selectM
             OLDJOB_M = Cmdj.Execute()
             While Not OLDJOB_M.EOF
@@ -86,7 +92,7 @@ Partial Public Class frmMain
                 ODCount = ODCount + 1
                 ' The detail rows are read through a second command on the old connection while
                 ' the master recordset is still open.
-                dbs_selectD = "SELECT JOBID,JOBSTATUS,LOGDT,DATASIZE,DATAGSIZE,REMARK FROM NHI_EII_LOG_D WHERE JOBID = '" & SqlText(JOBID) & "'"
+                dbs_selectD = "SELECT JOBID,JOBSTATUS,LOGDT,IIf(IsNull(DATASIZE),0,DATASIZE),IIf(IsNull(DATAGSIZE),0,DATAGSIZE),REMARK FROM NHI_EII_LOG_D WHERE JOBID = '" & SqlText(JOBID) & "'"
                 Cmdm.CommandText = dbs_selectD
                 OLDJOB_D = Cmdm.Execute()
                 While Not OLDJOB_D.EOF
@@ -99,12 +105,15 @@ Partial Public Class frmMain
                     MDCount = MDCount + 1
                     OLDJOB_D.MoveNext()
                 End While
+                OLDJOB_D.Close()
 
                 OLDJOB_M.MoveNext()
             End While
+            OLDJOB_M.Close()
         Catch ex As Exception
             MsgBox(ex.ToString)
             WriteLog(ex.ToString)
+            copyError = ex
         End Try
         WriteLog("Rebuild_mdb_job NHI_EII_LOG_M:" & ODCount.ToString & ", NHI_EII_LOG_D:" & MDCount.ToString)
         MsgBox("重置資料庫，從備份檔" & SrcName & "轉換到" & DestName & "。主要資料:" & ODCount.ToString & "筆，Detail:" & MDCount.ToString & "筆。")
@@ -112,6 +121,7 @@ Partial Public Class frmMain
         oldConnn = Nothing
         newConnn.Close()
         newConnn = Nothing
+        If copyError IsNot Nothing Then Throw copyError
     End Sub
 
     '****************************Rebuild MDB End****************************
@@ -168,7 +178,7 @@ Partial Public Class frmMain
                 Service.Start()
                 System.Threading.Thread.Sleep(6000)
                 Service.Stop()
-                System.Threading.Thread.Sleep(2000)
+                Service.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
                 Service = Nothing
             Catch ex As Exception
                 WriteLog(ex.ToString)
@@ -181,7 +191,13 @@ Partial Public Class frmMain
             ' oldName held only a file name for RenameFile. The connection string needs the full
             ' path.
             oldName = mdbPath + oldName
-            Rebuild_mdb_job(oldName, mdbPath2)
+            Try
+                Rebuild_mdb_job(oldName, mdbPath2)
+            Catch ex As Exception
+                WriteLog(ex.ToString)
+                Label7.Text = ex.ToString
+                GoTo RestartService
+            End Try
             '==========清空資料庫及XML暫存檔
             If CheckBox1.Checked = True Then
                 Clean_mdb_xml(oldName)

@@ -66,6 +66,10 @@ Namespace ADODB
                 Return New Fields(rows(position))
             End Get
         End Property
+
+        Public Sub Close()
+            rows.Clear()
+        End Sub
     End Class
 
     Public Class Fields

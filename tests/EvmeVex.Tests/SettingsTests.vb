@@ -108,6 +108,8 @@ Public Class SettingsTests
         MonitorTests.AddJob("NHI_B03", "B03", 1)
         MonitorTests.AddJob("NHI_A99", "A99", 2)
         WorkFolder.Query("INSERT INTO NHI_EII_LOG_D VALUES ('NHI_B03','B03','" & Date.Now.ToString("yyyy/MM/dd HH:mm:ss") & "',20,0,'retry')")
+        MonitorTests.AddJob("NHI_B05", "B05")
+        WorkFolder.Query("UPDATE NHI_EII_LOG_M SET UploadGSize=NULL WHERE JobId='NHI_B05';UPDATE NHI_EII_LOG_D SET DataSize=NULL,DataGSize=NULL WHERE JobId='NHI_B05'")
         For Each job As String In {"NHI_A00", "NHI_B03", "NHI_A99"}
             IO.File.WriteAllText(ApRoot & "NHI_AP\" & job & ".def.xml", "<def/>")
         Next
@@ -122,14 +124,36 @@ Public Class SettingsTests
 
         Dim backups = IO.Directory.GetFiles(".").Select(Function(f) IO.Path.GetFileName(f)).Where(Function(f) Regex.IsMatch(f, "^C:\\NHI\\NHIEII\\NHI_EII\\NHI_EII\.\d{14}\.bak\.mdb$")).ToList
         Dim backup As String = Assert.Single(backups)
-        Assert.Equal("NHI_A00,NHI_A99,NHI_B03", WorkFolder.Run("sqlite3", """" & backup & """ ""SELECT group_concat(JobId) FROM (SELECT JobId FROM NHI_EII_LOG_M ORDER BY JobId)""").Trim)
-        Assert.Equal("NHI_A00,NHI_B03", WorkFolder.Query("SELECT group_concat(JobId) FROM (SELECT JobId FROM NHI_EII_LOG_M ORDER BY JobId)"))
-        Assert.Equal("NHI_A00 A00 10,NHI_B03 A00 10,NHI_B03 B03 20", WorkFolder.Query("SELECT group_concat(d) FROM (SELECT JobId||' '||JobStatus||' '||DataSize d FROM NHI_EII_LOG_D ORDER BY d)"))
+        Assert.Equal("NHI_A00,NHI_A99,NHI_B03,NHI_B05", WorkFolder.Run("sqlite3", """" & backup & """ ""SELECT group_concat(JobId) FROM (SELECT JobId FROM NHI_EII_LOG_M ORDER BY JobId)""").Trim)
+        Assert.Equal("NHI_A00,NHI_B03,NHI_B05", WorkFolder.Query("SELECT group_concat(JobId) FROM (SELECT JobId FROM NHI_EII_LOG_M ORDER BY JobId)"))
+        Assert.Equal("NHI_A00 A00 10,NHI_B03 A00 10,NHI_B03 B03 20,NHI_B05 A00 0", WorkFolder.Query("SELECT group_concat(d) FROM (SELECT JobId||' '||JobStatus||' '||DataSize d FROM NHI_EII_LOG_D ORDER BY d)"))
         Assert.Equal({True, True, False}, {"NHI_A00", "NHI_B03", "NHI_A99"}.Select(Function(job) IO.File.Exists(ApRoot & "NHI_AP\" & job & ".def.xml")).ToArray)
         Assert.Equal({False, False, False, True, True, True}, dated.Select(Function(log) IO.File.Exists(log)).ToArray)
         Assert.True(Running())
         Assert.Equal(2, Ui.Messages.Count)
-        Assert.Equal("重置資料庫，從備份檔" & backup & "轉換到" & ApRoot & "NHI_EII.mdb。主要資料:2筆，Detail:3筆。", Ui.Messages(1))
+        Assert.Equal("重置資料庫，從備份檔" & backup & "轉換到" & ApRoot & "NHI_EII.mdb。主要資料:3筆，Detail:4筆。", Ui.Messages(1))
         Assert.Equal("資料庫轉置完成..........", Ui.Run(Function() main.Label7.Text))
+    End Sub
+
+    <Fact>
+    Public Sub Button18ShowsAFailedCopyOrAMissingNewDatabaseAsAFailureAndRestartsTheService()
+        MonitorTests.AddJob("NHI_A99", "A99", 2)
+        IO.File.WriteAllText(ApRoot & "NHI_AP\NHI_A99.def.xml", "<def/>")
+        Dim main As EvmeVex.frmMain = Ui.OpenMain()
+        Ui.Run(Sub() main.CheckBox1.Checked = True)
+        Dim reset = Sub(expected As String)
+                        Ui.Answers.Enqueue(DialogResult.Yes)
+                        Ui.Click(main.Button18)
+                        Assert.StartsWith(expected, Ui.Run(Function() main.Label7.Text))
+                        Assert.True(Ui.Run(Function() main.Button18.Enabled))
+                        Assert.True(IO.File.Exists(ApRoot & "NHI_AP\NHI_A99.def.xml"))
+                        Assert.True(Running())
+                    End Sub
+        ' A job that has not run yet has no run date, and its copy fails.
+        WorkFolder.Query("INSERT INTO NHI_EII_LOG_M (JobId,JobStatus) VALUES ('NHI_UNRUN','A00')")
+        reset("System.InvalidCastException")
+        ' The service makes its database elsewhere, so no new NHI_EII.mdb stands.
+        IO.File.WriteAllText(Config, IO.File.ReadAllText(Config).Replace("NHI_EII.mdb<", "NHI_EII_NEW.mdb<"))
+        reset("System.IO.FileNotFoundException")
     End Sub
 End Class
