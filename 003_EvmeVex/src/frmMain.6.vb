@@ -105,8 +105,7 @@ Partial Public Class frmMain
     ''' days' logs are staged in DebugLog, zipped, and the staging folder is removed.
     ''' </summary>
     Private Sub Get_NHIEII_log(ByVal LogNumber As String)
-        ' This conversion is outside the Try, so non-numeric input throws to the caller before the
-        ' service is stopped.
+        ' The caller passes only integer text, so this conversion outside the Try does not throw.
         Dim LogNum As Integer = Convert.ToInt32(LogNumber)
         Dim i As Integer
         Dim TargetDir As String = DWDirTextBox.Text & "\DebugLog"
@@ -123,7 +122,7 @@ Partial Public Class frmMain
         Dim isRestartService As Boolean
         Dim Temp_WINDIR As String
         Dim service3 As Object
-        isRestartService = True
+        isRestartService = False
         Temp_WINDIR = Environment.GetEnvironmentVariable("WINDIR")
         TempDir = Temp_WINDIR & "\TEMP\"
 
@@ -184,12 +183,12 @@ Partial Public Class frmMain
                 Dim NHIEIIDir As New System.IO.FileInfo(LogFilePath)
                 System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
 
-                ' This file is copied without an existence check; if absent, the copy throws and
-                ' no zip is made.
                 LogFilePath = "C:\NHI\NHIEII\NHI_EII\" & YY & MM & DD & "_NHIEII.log"
 
-                NHIEIIDir = New System.IO.FileInfo(LogFilePath)
-                System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                If File.Exists(LogFilePath) Then
+                    NHIEIIDir = New System.IO.FileInfo(LogFilePath)
+                    System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                End If
 
                 LogFilePath = "C:\NHI\NHIEII" & YY & "-" & MM & "-" & DD & ".log"
 
@@ -198,9 +197,10 @@ Partial Public Class frmMain
                     System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
                 End If
 
+                TempDir = Temp_WINDIR & "\TEMP\"
                 LogFilePath = TempDir & "ZALDELIN_EII_PROC_" & yearNum & MM & DD & ".log"
-                ' Once the PROC log is missing from the Windows temp folder, TempDir switches to
-                ' %TEMP% for the rest of this day and all later days.
+                ' When the PROC log is missing from the Windows temp folder, TempDir switches to
+                ' %TEMP% for the rest of this day.
                 If Not File.Exists(LogFilePath) Then
                     TempDir = Environment.GetEnvironmentVariable("TEMP") & "\"
                     LogFilePath = TempDir & "ZALDELIN_EII_PROC_" & yearNum & MM & DD & ".log"
@@ -246,7 +246,7 @@ SearchLog:
             AXNHIConDir = New System.IO.FileInfo(LogFilePath)
             System.IO.File.Copy(LogFilePath, TargetDir & AXNHIConDir.Name, True)
 
-            ArchiveCMDStr = "C:\NHI\NHIEII\ArchiveFolder.vbs" & " " & ZipTarget & " " & TargetDir
+            ArchiveCMDStr = """C:\NHI\NHIEII\ArchiveFolder.vbs"" """ & ZipTarget & """ """ & TargetDir & """"
             LogFilePath = ArchiveCMDStr
 
             Dim startInfo As New System.Diagnostics.ProcessStartInfo()
@@ -307,7 +307,7 @@ SearchLog:
 
             Else
 
-                If String.Compare(JobIDTextBox.Text.Substring(0, 3), "log", True) = 0 Then
+                If String.Compare(JobIDTextBox.Text.Substring(0, 3), "log", True) = 0 AndAlso Integer.TryParse(JobIDTextBox.Text.Substring(3), Nothing) Then
                     If Directory.Exists(DWDirTextBox.Text) Then
                         ' "log5" archives five days; "log" alone, handled below, archives one.
                         Get_NHIEII_log(JobIDTextBox.Text.Substring(3))
@@ -401,7 +401,7 @@ SearchLog:
                     filecount = 0
                     For Each column In showDt.Columns
                         filecount = filecount + 1
-                        myFile.Write("""" & row(column.ColumnName) & """,")
+                        myFile.Write("""" & Replace(row(column.ColumnName).ToString, """", """""") & """,")
                     Next
                     myFile.Write(vbCrLf)
                 Next

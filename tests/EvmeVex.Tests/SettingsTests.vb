@@ -156,4 +156,35 @@ Public Class SettingsTests
         IO.File.WriteAllText(Config, IO.File.ReadAllText(Config).Replace("NHI_EII.mdb<", "NHI_EII_NEW.mdb<"))
         reset("System.IO.FileNotFoundException")
     End Sub
+
+    <Fact>
+    Public Sub GetButtonLogStagesADayWithoutItsSuffixedLogAndRejectsOtherText()
+        Dim day As String = Date.Now.AddDays(-1).ToString("yyyyMMdd")
+        IO.File.WriteAllText(ApRoot & "NHIEII_" & day & ".log", "log")
+        Dim main As EvmeVex.frmMain = Ui.OpenMain()
+        Dim press = Function(text As String) As String
+                        Ui.Messages.Clear()
+                        Ui.Run(Sub() main.JobIDTextBox.Text = text)
+                        Ui.Click(main.GetButton)
+                        Assert.True(Ui.Run(Function() main.GetButton.Enabled))
+                        Return Assert.Single(Ui.Messages)
+                    End Function
+        Assert.Equal("JobID格式不正確！ ", press("logx"))
+
+        ' Here the archive step stops at cscript.exe, a Windows program, after staging the files.
+        Assert.Contains("ArchiveFolder.vbs", press("log1"))
+        For Each staged As String In {ApRoot & "NHIEII_" & day & ".log", ApRoot & "NHI_Config.XML", ApRoot & "NHI_AX_Config.XML"}
+            Assert.True(IO.File.Exists("upload\DebugLog\" & New IO.FileInfo(staged).Name), staged)
+        Next
+        Assert.True(Running())
+
+        ' With no service manager the service status cannot be read.
+        Dim path As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", "/usr/bin:/bin")
+        Try
+            Assert.StartsWith("產生log失敗於", press("log"))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", path)
+        End Try
+    End Sub
 End Class
