@@ -50,12 +50,13 @@ Public Module Module1
             Dim oldExists As Boolean = File.Exists("C:\Program Files\EvmeVex\EvmeVex.exe")
             Dim oldExistsX86 As Boolean = File.Exists("C:\Program Files (x86)\EvmeVex\EvmeVex.exe")
             ' Renaming both executables to .ex_ disables the older install at either Program Files
-            ' location. A failed rename, for example a locked or absent loader, throws out of Main
-            ' before the tray context starts.
+            ' location. A failed rename, for example a locked or absent loader, is shown, and the
+            ' tray context starts all the same.
             If oldExists Or oldExistsX86 Then
                 Dim debugStr As String = "偵測到您的電腦同時執行「醫療資料傳輸共通介面API」兩個版本，為確保作業正常運作，請問是否由本系統協助停止舊版（2.3版）?" _
                 & vbCrLf & "[註] 若按「否」，請自行將舊版停用，才可確保作業正常運作。"
                 If MsgBox(debugStr, MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, "發現舊版程式") = MsgBoxResult.Yes Then
+                    Try
                     If oldExists Then
                         My.Computer.FileSystem.RenameFile("C:\Program Files\EvmeVex\EvmeVex.exe", "EvmeVex.ex_")
                         My.Computer.FileSystem.RenameFile("C:\Program Files\EvmeVex\BRANONIA_EII_Loader.exe", "BRANONIA_EII_Loader.ex_")
@@ -64,6 +65,9 @@ Public Module Module1
                         My.Computer.FileSystem.RenameFile("C:\Program Files (x86)\EvmeVex\EvmeVex.exe", "EvmeVex.ex_")
                         My.Computer.FileSystem.RenameFile("C:\Program Files (x86)\EvmeVex\BRANONIA_EII_Loader.exe", "BRANONIA_EII_Loader.ex_")
                     End If
+                    Catch ex As Exception
+                        MsgBox(ex.Message)
+                    End Try
                 End If
             End If
             Application.EnableVisualStyles()
@@ -79,7 +83,7 @@ Public Module Module1
         Dim logfilename As String
         Dim pException As String
         Try
-            LogPath = ProgPath
+            LogPath = ProgPath & "\"
             pException = ""
         Catch e As Exception
             LogPath = Application.StartupPath & "\"

@@ -34,6 +34,7 @@ Public Class MonitorTests
         Assert.True(Ui.WaitFor(Function() Rows(main) = 2 AndAlso main.Label32.Text = "總數：2"))
         Assert.Contains(jobId, Ui.Run(Function() main.DataMain.Rows.Cast(Of DataGridViewRow).Select(Function(row) row.Cells(5).Value).ToList))
         Assert.Equal({"7", "incoming", "incoming", "完成：0"}, Ui.Run(Function() {main.ComboBox2.Text, main.TextBox4.Text, main.DWDirTextBox.Text, main.Label31.Text}))
+        Assert.True(IO.File.Exists("C:\NHI\NHIEII\" & Date.Now.ToString("yyyy-MM-dd") & ".log"))
     End Sub
 
     <Fact>
