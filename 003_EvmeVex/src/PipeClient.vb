@@ -70,6 +70,7 @@ Public Class PipeClient
             If Not IsConnected Then mFullName = value _
                  Else Throw New InvalidOperationException("Property is read-only while the client is connected.")
             Dim openSock As New System.Net.Sockets.TcpClient
+            openSock.Close()
         End Set
     End Property
 
@@ -138,8 +139,10 @@ Public Class PipeClient
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                ' The stream goes first, so it can flush through the handle before that closes;
+                ' it is Nothing when Connect never succeeded.
+                If mStream IsNot Nothing Then mStream.Dispose()
                 mHandle.Close()
-                mStream.Dispose()
             End If
         End If
         Me.disposedValue = True

@@ -72,4 +72,11 @@ Public Class CommandTests
         Assert.Equal("0", Ui.Run(Function() main.JobIDTextBox.Text))
         Assert.Contains("RUNNING", WorkFolder.Run("sc.exe", "query NHIEIIService"))
     End Sub
+
+    <Fact>
+    Public Sub APipeClientThatNeverConnectedDisposes()
+        Dim client As New EvmeVex.PipeClient("\\.\pipe\EvmeVex")
+        client.Dispose()
+        Assert.False(client.IsConnected)
+    End Sub
 End Class
