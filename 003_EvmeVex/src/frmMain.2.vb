@@ -188,16 +188,16 @@ Partial Public Class frmMain
         DataMain.DataSource = view
 
         DataMain.Columns(2).HeaderText = "作業唯一序號(EII code)"
-        DataMain.Columns(7).DefaultCellStyle.Format = "N0"
-        DataMain.Columns(7).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-        DataMain.Columns(8).DefaultCellStyle.Format = "N0"
-        DataMain.Columns(8).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+        DataMain.Columns(9).DefaultCellStyle.Format = "N0"
+        DataMain.Columns(9).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+        DataMain.Columns(10).DefaultCellStyle.Format = "N0"
+        DataMain.Columns(10).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         DataMain.Refresh()
         view = Nothing
 
         '--NHIEIIService-----------------------------------------
         Try
-            Dim sc As ServiceController = New ServiceController("NHIEIIService")
+            Using sc As ServiceController = New ServiceController("NHIEIIService")
 
             If sc.Status <> ServiceControllerStatus.Running Then
                 Label4.Text = "NHI_EII 服務狀態：停止中"
@@ -211,7 +211,7 @@ Partial Public Class frmMain
                 StopServiceButton.Enabled = True
                 StartServiceButton.Enabled = False
             End If
-            sc = Nothing
+            End Using
 
         Catch ex As Exception
             ' Reached when the service status cannot be read, for example when the service is not
@@ -239,9 +239,9 @@ Partial Public Class frmMain
 
             total = total / (1000 * 1000)
             If total < 300 Then
-                Label26.ForeColor = Color.OrangeRed
-            Else
                 Label26.ForeColor = Color.Red
+            Else
+                Label26.ForeColor = Color.OrangeRed
             End If
 
         ElseIf total > 1000 Then
@@ -288,12 +288,13 @@ Partial Public Class frmMain
                 ' connect timeout, so an unreachable host can stretch one pass well past 30 s.
                 C.Connect(HostIP, 12100)
                 UpdateUI("OK", Label14)
-                Label14.ForeColor = Color.Green
+                Invoke(New MethodInvoker(Sub() Label14.ForeColor = Color.Green))
                 C.Close()
                 C = Nothing
             Catch Ex
+                If C IsNot Nothing Then C.Close()
                 UpdateUI("NG", Label14)
-                Label14.ForeColor = Color.Red
+                Invoke(New MethodInvoker(Sub() Label14.ForeColor = Color.Red))
             End Try
             Try
                 C = New System.Net.Sockets.TcpClient
@@ -301,12 +302,13 @@ Partial Public Class frmMain
                 C.ReceiveTimeout = 500
                 C.Connect(HostIP, 12200)
                 UpdateUI("OK", Label15)
-                Label15.ForeColor = Color.Green
+                Invoke(New MethodInvoker(Sub() Label15.ForeColor = Color.Green))
                 C.Close()
                 C = Nothing
             Catch Ex
+                If C IsNot Nothing Then C.Close()
                 UpdateUI("NG", Label15)
-                Label15.ForeColor = Color.Red
+                Invoke(New MethodInvoker(Sub() Label15.ForeColor = Color.Red))
             End Try
             Try
                 C = New System.Net.Sockets.TcpClient
@@ -319,12 +321,13 @@ Partial Public Class frmMain
                 End If
 
                 UpdateUI("OK", Label16)
-                Label16.ForeColor = Color.Green
+                Invoke(New MethodInvoker(Sub() Label16.ForeColor = Color.Green))
                 C.Close()
                 C = Nothing
             Catch Ex
+                If C IsNot Nothing Then C.Close()
                 UpdateUI("NG", Label16)
-                Label16.ForeColor = Color.Red
+                Invoke(New MethodInvoker(Sub() Label16.ForeColor = Color.Red))
             End Try
 
             Try
@@ -333,12 +336,13 @@ Partial Public Class frmMain
                 C.ReceiveTimeout = 500
                 C.Connect(HostIP, 12400)
                 UpdateUI("OK", Label17)
-                Label17.ForeColor = Color.Green
+                Invoke(New MethodInvoker(Sub() Label17.ForeColor = Color.Green))
                 C.Close()
                 C = Nothing
             Catch Ex
+                If C IsNot Nothing Then C.Close()
                 UpdateUI("NG", Label17)
-                Label17.ForeColor = Color.Red
+                Invoke(New MethodInvoker(Sub() Label17.ForeColor = Color.Red))
             End Try
             Try
                 C = New System.Net.Sockets.TcpClient
@@ -346,12 +350,13 @@ Partial Public Class frmMain
                 C.ReceiveTimeout = 500
                 C.Connect(HostIP, 12500)
                 UpdateUI("OK", Label18)
-                Label18.ForeColor = Color.Green
+                Invoke(New MethodInvoker(Sub() Label18.ForeColor = Color.Green))
                 C.Close()
                 C = Nothing
             Catch Ex
+                If C IsNot Nothing Then C.Close()
                 UpdateUI("NG", Label18)
-                Label18.ForeColor = Color.Red
+                Invoke(New MethodInvoker(Sub() Label18.ForeColor = Color.Red))
             End Try
             Try
                 C = New System.Net.Sockets.TcpClient
@@ -359,12 +364,13 @@ Partial Public Class frmMain
                 C.ReceiveTimeout = 500
                 C.Connect(HostIP, 12600)
                 UpdateUI("OK", Label19)
-                Label19.ForeColor = Color.Green
+                Invoke(New MethodInvoker(Sub() Label19.ForeColor = Color.Green))
                 C.Close()
                 C = Nothing
             Catch Ex
+                If C IsNot Nothing Then C.Close()
                 UpdateUI("NG", Label19)
-                Label19.ForeColor = Color.Red
+                Invoke(New MethodInvoker(Sub() Label19.ForeColor = Color.Red))
             End Try
 
             Try
@@ -373,12 +379,13 @@ Partial Public Class frmMain
                 C.ReceiveTimeout = 500
                 C.Connect(AxHostIP, 12400)
                 UpdateUI("OK", Label28)
-                Label28.ForeColor = Color.Green
+                Invoke(New MethodInvoker(Sub() Label28.ForeColor = Color.Green))
                 C.Close()
                 C = Nothing
             Catch Ex
+                If C IsNot Nothing Then C.Close()
                 UpdateUI("NG", Label28)
-                Label28.ForeColor = Color.Red
+                Invoke(New MethodInvoker(Sub() Label28.ForeColor = Color.Red))
             End Try
             System.Threading.Thread.Sleep(30000)
         End While
@@ -393,21 +400,22 @@ Partial Public Class frmMain
         Dim Ex As Exception
 
 
-        ' Any exception in the loop, whether from the grid or the database, is swallowed here, and
-        ' polling stops until the thread is started again.
+        ' Any exception in the loop, whether from the grid or the database, is logged here, and
+        ' polling starts again after the usual 2 s.
+Poll:
         Try
             While (1)
                 If DataMain.SortedColumn IsNot Nothing Then
                     SortColIndex = DataMain.SortedColumn.Index
                     If DataMain.SortOrder = SortOrder.Ascending Then
-                        SortStr = DataMain.Columns(SortColIndex).Name & " ASC"
+                        SortStr = DataMain.Columns(SortColIndex).DataPropertyName & " ASC"
                     Else
-                        SortStr = DataMain.Columns(SortColIndex).Name & " DESC"
+                        SortStr = DataMain.Columns(SortColIndex).DataPropertyName & " DESC"
                     End If
 
                 Else
-                    ' Sort strings use grid column names, which are the SQL aliases, so the
-                    ' default must match the 更新時間 alias.
+                    ' Sort strings use the columns' data property names, which are the SQL
+                    ' aliases, so the default must match the 更新時間 alias.
                     SortStr = "更新時間 DESC"
                 End If
                 '----Monitor Select2------------------------------------
@@ -479,12 +487,14 @@ Partial Public Class frmMain
                     Me.BeginInvoke(CallDataBindToDataGrid)
                 End If
 
-                TextBox3.Text = GetTodayLogName()
+                UpdateUI(GetTodayLogName(), TextBox3)
                 ' The job log is polled every 2 s.
                 System.Threading.Thread.Sleep(2000)
             End While
         Catch Ex
-
+            WriteLog(Ex.ToString)
+            System.Threading.Thread.Sleep(2000)
+            GoTo Poll
         End Try
     End Sub
 
@@ -565,13 +575,15 @@ Partial Public Class frmMain
             Else
                 sc.Stop()
                 ' If the service does not stop within 30 s, WaitForStatus throws and the catch
-                ' below swallows it, so Start is never called.
+                ' below logs and shows it, so Start is never called.
                 sc.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(30))
                 sc.Start()
             End If
             sc = Nothing
 
         Catch ex As Exception
+            WriteLog(ex.ToString)
+            MsgBox(ex.Message)
         End Try
     End Sub
 

@@ -15,6 +15,7 @@ Namespace Global.System.ServiceProcess
     End Enum
 
     Public Class ServiceController
+        Implements IDisposable
         Private ReadOnly serviceName As String
 
         Public Sub New(name As String)
@@ -35,6 +36,10 @@ Namespace Global.System.ServiceProcess
 
         Public Sub [Stop]()
             Sc("stop")
+        End Sub
+
+        ''' <summary>Nothing to release: each call runs sc.exe to its end.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
 
         Public Sub WaitForStatus(desiredStatus As ServiceControllerStatus, timeout As TimeSpan)

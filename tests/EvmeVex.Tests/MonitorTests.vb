@@ -68,12 +68,27 @@ Public Class MonitorTests
     End Sub
 
     <Fact>
+    Public Sub PollingGoesOnAfterTheDatabaseWasAwayForAMoment()
+        AddJob("NHI_1", "A00")
+        Dim main As EvmeVex.frmMain = Ui.OpenMain()
+        Assert.True(Ui.WaitFor(Function() Rows(main) = 1))
+        ' As while Button18 renames it and the service makes a new one.
+        Const Db As String = "C:\NHI\NHIEII\NHI_EII\NHI_EII.mdb"
+        IO.File.Move(Db, "away.mdb")
+        Threading.Thread.Sleep(3000)
+        IO.File.Move("away.mdb", Db)
+        AddJob("NHI_2", "A00")
+        Assert.True(Ui.WaitFor(Function() Rows(main) = 2))
+    End Sub
+
+    <Fact>
     Public Sub ProbesShowOkWhereAListenerAnswersAndNgElsewhere()
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 12100)
         listener.Start()
         Try
             Dim main As EvmeVex.frmMain = Ui.OpenMain()
             Assert.True(Ui.WaitFor(Function() main.Label14.Text = "OK" AndAlso main.Label15.Text = "NG"))
+            Assert.Equal({Drawing.Color.Green, Drawing.Color.Red}, Ui.Run(Function() {main.Label14.ForeColor, main.Label15.ForeColor}))
         Finally
             listener.Stop()
         End Try
