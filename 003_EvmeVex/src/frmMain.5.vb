@@ -30,9 +30,8 @@ Partial Public Class frmMain
         '讀取xml相關組態設定
         Load_Cfg_xml()
 
-        ' This is a string comparison, so the version text is compared character by character, and
-        ' a blank version also triggers the warning.
-        If DLL_Version < "50" Or DLL_Version = "" Then
+        ' The version is compared as a number, and a blank version also triggers the warning.
+        If Val(DLL_Version) < 50 Or DLL_Version = "" Then
             WriteLog("DLL_Version:" + DLL_Version.ToString())
             MsgBox("檔案 " & CfgFile & " 以及 " & AxCfgFile & " 版本過舊，請進行以下動作：" & vbCrLf & "(1)暫停傳送服務" & vbCrLf & "(2)把這兩個檔案刪除或改名" & vbCrLf & "(3)關閉本程式，再重新啟動！" & vbCrLf & "(4)點選系統設定-->讀卡機設定,重新設定COM port！")
         End If
@@ -370,9 +369,7 @@ Partial Public Class frmMain
                 Exit Sub
             End If
             Dim FileLeng As Long
-            ' This handler stays active for the rest of the method, so any later runtime error
-            ' (saving the XML, restarting the service) also ends at the Reader.dll message under
-            ' L1.
+            ' This handler covers only the Reader.dll check below; it is switched off after it.
             On Error GoTo L1
             FileLeng = FileLen(TextBox2.Text)
             ' A missing file makes FileLen raise and jump to L1. A file under 1000 bytes is
@@ -380,6 +377,7 @@ Partial Public Class frmMain
             If FileLeng < 1000 Then
                 GoTo L1
             End If
+            On Error GoTo 0
         End If
 
         If MsgBox("確定變更讀卡機設定？", vbOKCancel, "變更設定") <> MsgBoxResult.Ok Then Exit Sub
