@@ -55,7 +55,7 @@ Partial Public Class frmMain
                     File.Delete(LogFilePath)
                 End If
 
-                LogFilePath = "C:\NHI\NHIEII" & YY & "-" & MM & "-" & DD & ".log"
+                LogFilePath = "C:\NHI\NHIEII\" & YY & "-" & MM & "-" & DD & ".log"
                 If File.Exists(LogFilePath) Then
                     File.Delete(LogFilePath)
                 End If
@@ -190,7 +190,7 @@ Partial Public Class frmMain
                     System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
                 End If
 
-                LogFilePath = "C:\NHI\NHIEII" & YY & "-" & MM & "-" & DD & ".log"
+                LogFilePath = "C:\NHI\NHIEII\" & YY & "-" & MM & "-" & DD & ".log"
 
                 If File.Exists(LogFilePath) Then
                     NHIEIIDir = New System.IO.FileInfo(LogFilePath)

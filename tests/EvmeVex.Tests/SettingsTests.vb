@@ -30,7 +30,7 @@ Public Class SettingsTests
     ''' <summary>Service logs of a day some months ago, under the three names the platform gives them.</summary>
     Private Shared Function Logs(monthsAgo As Integer) As String()
         Dim day As Date = Date.Now.AddMonths(-monthsAgo)
-        Return {ApRoot & "NHIEII_" & day.ToString("yyyyMMdd") & ".log", ApRoot & day.ToString("yyyyMMdd") & "_NHIEII.log", "C:\NHI\NHIEII" & day.ToString("yyyy-MM-dd") & ".log"}
+        Return {ApRoot & "NHIEII_" & day.ToString("yyyyMMdd") & ".log", ApRoot & day.ToString("yyyyMMdd") & "_NHIEII.log", "C:\NHI\NHIEII\" & day.ToString("yyyy-MM-dd") & ".log"}
     End Function
 
     <Fact>
