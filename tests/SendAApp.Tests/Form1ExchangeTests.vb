@@ -15,26 +15,45 @@ Public Class Form1ExchangeTests
         File.WriteAllText(upload, "<claim/>")
     End Sub
 
-    ''' <summary>Plays the peer on 127.0.0.1:11000 for one Form1, shown as OtherMethod shows it,
+    Private failure As Exception
+    Private boxesClosed As Integer
+
+    ''' <summary>Shows one Form1 on its own UI thread, as OtherMethod shows it, and closes it once
+    ''' shown; a message box it shows is closed as a user would, and counted.</summary>
+    Private Function ShowForm() As Thread
+        Dim ui As New Thread(Sub()
+                                 Dim closer As New Windows.Forms.Timer With {.Interval = 200}
+                                 AddHandler closer.Tick, Sub()
+                                                             For Each box As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(f) TypeOf f IsNot SendAApp.Form1).ToList()
+                                                                 boxesClosed += 1
+                                                                 box.Close()
+                                                             Next
+                                                         End Sub
+                                 closer.Start()
+                                 Try
+                                     Using form As New SendAApp.Form1
+                                         AddHandler form.Shown, Sub() form.Close()
+                                         form.ShowDialog()
+                                     End Using
+                                 Catch ex As Exception
+                                     failure = ex
+                                 End Try
+                                 closer.Stop()
+                             End Sub)
+        ui.IsBackground = True
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        Return ui
+    End Function
+
+    ''' <summary>Plays the peer on 127.0.0.1:11000 for one Form1 (ShowForm),
     ''' and answers what came back after RD, decoded as UTF-16.</summary>
     Private Function Exchange(command As String) As String
         Dim listener As New TcpListener(IPAddress.Loopback, 11000)
         listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         listener.Start()
         Try
-            Dim failure As Exception = Nothing
-            Dim ui As New Thread(Sub()
-                                     Try
-                                         Using form As New SendAApp.Form1
-                                             AddHandler form.Shown, Sub() form.Close()
-                                             form.ShowDialog()
-                                         End Using
-                                     Catch ex As Exception
-                                         failure = ex
-                                     End Try
-                                 End Sub)
-            ui.SetApartmentState(ApartmentState.STA)
-            ui.Start()
+            Dim ui As Thread = ShowForm()
             Using peer As Socket = listener.AcceptSocket()
                 Dim rd(1) As Byte
                 peer.ReceiveTimeout = 15000
@@ -43,6 +62,7 @@ Public Class Form1ExchangeTests
                 peer.Send(Encoding.ASCII.GetBytes(command))
                 Assert.True(ui.Join(30000), "Form1 did not close")
                 Assert.Null(failure)
+                Assert.Equal(0, boxesClosed)
                 Dim answer As New List(Of Byte)
                 Dim buffer(1023) As Byte
                 Do While peer.Available > 0
@@ -76,35 +96,12 @@ Public Class Form1ExchangeTests
         Assert.Matches("^NHI_[0-9A-F]+$", jobId)
         Assert.Equal("Download|NHI_Download 2024", WorkFolder.Query("SELECT m.JobType||'|'||d.Remark FROM NHI_EII_LOG_M m JOIN NHI_EII_LOG_D d ON d.JobId=m.JobId WHERE m.JobId='" & jobId & "'"))
     End Sub
+
     <Fact>
     Public Sub WithNoPeerTheErrorIsShownAndTheFormStillOpens()
-        Dim failure As Exception = Nothing
-        Dim messages As Integer = 0
-        Dim ui As New Thread(Sub()
-                                 ' Closes the error box that Form1 shows, as a user would.
-                                 Dim closer As New Windows.Forms.Timer With {.Interval = 200}
-                                 AddHandler closer.Tick, Sub()
-                                                             For Each box As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(f) TypeOf f IsNot SendAApp.Form1).ToList()
-                                                                 messages += 1
-                                                                 box.Close()
-                                                             Next
-                                                         End Sub
-                                 closer.Start()
-                                 Try
-                                     Using form As New SendAApp.Form1
-                                         AddHandler form.Shown, Sub() form.Close()
-                                         form.ShowDialog()
-                                     End Using
-                                 Catch ex As Exception
-                                     failure = ex
-                                 End Try
-                                 closer.Stop()
-                             End Sub)
-        ui.IsBackground = True
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.Start()
+        Dim ui As Thread = ShowForm()
         Assert.True(ui.Join(30000), "Form1 did not close")
         Assert.Null(failure)
-        Assert.Equal(1, messages)
+        Assert.Equal(1, boxesClosed)
     End Sub
 End Class
