@@ -6,4 +6,4 @@ set -e
 stubs=$(dirname "$(readlink -f "$0")")
 cd "$("$stubs/layout.sh" "${1:-$stubs/../run}")"
 export PATH="$stubs:$PATH"
-exec mono "$stubs/../003_EvmeVex/src/bin/Debug/net48/EvmeVex.exe"
+exec mono "$stubs/../EvmeVex/bin/Debug/net48/EvmeVex.exe"
