@@ -50,7 +50,7 @@ Public Class NHI_CAB_LIB
             Return "檔案不存在(" & file & ")"
         End If
 
-        If checkExtension2(file) = False Then
+        If checkFileUploadExtension(file) = False Then
             Return "檔案副檔名不正確(" & file & ")"
         End If
 
@@ -121,7 +121,7 @@ Public Class NHI_CAB_LIB
         End If
         WriteLog("names count ok")
 
-        Dim dicomdiirlist_temp As New List(Of String)
+        Dim dicomdirlist_temp As New List(Of String)
         Dim names_temp As New List(Of String)
         Dim ret As String
         For num = 0 To fileCount - 1
@@ -136,7 +136,7 @@ Public Class NHI_CAB_LIB
             ' This matches "DICOMDIR" anywhere in the path, including folder names. A match queues
             ' the whole containing folder for packing.
             If filelist_temp.Item(num).ToUpper.Contains("DICOMDIR") Then
-                dicomdiirlist_temp.Add(filelist_temp.Item(num))
+                dicomdirlist_temp.Add(filelist_temp.Item(num))
                 names_temp.Add(namelist_temp.Item(num))
             End If
         Next
@@ -158,18 +158,18 @@ Public Class NHI_CAB_LIB
             '創立CAB檔
             Dim cab As CabInfo = New CabInfo(cabPath)
             '將檔案裝入CAB檔內
-            For i = 0 To dicomdiirlist_temp.Count - 1
+            For i = 0 To dicomdirlist_temp.Count - 1
                 WriteLog("Pack " & i & " start")
                 ' Each Pack or PackFiles call creates the cabinet anew, so the folder's files join
                 ' the lists under their paths in the folder and are packed in one call below.
-                Dim dicomFolder As String = IO.Path.GetDirectoryName(dicomdiirlist_temp.Item(i))
+                Dim dicomFolder As String = IO.Path.GetDirectoryName(dicomdirlist_temp.Item(i))
                 For Each dicomFile As String In IO.Directory.GetFiles(dicomFolder, "*", IO.SearchOption.AllDirectories)
                     filelist_temp.Add(dicomFile)
                     namelist_temp.Add(dicomFile.Substring(dicomFolder.Length + 1))
                 Next
                 ' The DICOMDIR entry leaves both lists because its folder is packed whole.
                 ' List.Remove deletes only the first equal value.
-                filelist_temp.Remove(dicomdiirlist_temp.Item(i))
+                filelist_temp.Remove(dicomdirlist_temp.Item(i))
                 namelist_temp.Remove(names_temp.Item(i))
                 WriteLog("Pack " & i & " ok")
             Next
@@ -234,7 +234,7 @@ Public Class NHI_CAB_LIB
         End If
         WriteLog("names count ok")
 
-        Dim dicomdiirlist_temp As New List(Of String)
+        Dim dicomdirlist_temp As New List(Of String)
         Dim names_temp As New List(Of String)
         Dim ret As String
         For num = 0 To fileCount - 1
@@ -246,7 +246,7 @@ Public Class NHI_CAB_LIB
             End If
 
             If filelist_temp.Item(num).ToUpper.Contains("DICOMDIR") Then
-                dicomdiirlist_temp.Add(filelist_temp.Item(num))
+                dicomdirlist_temp.Add(filelist_temp.Item(num))
                 names_temp.Add(namelist_temp.Item(num))
             End If
         Next
@@ -267,14 +267,14 @@ Public Class NHI_CAB_LIB
             Dim szr As SevenZipCompressor
             szr = New SevenZipCompressor
             '將檔案裝入7z檔內
-            For i = 0 To dicomdiirlist_temp.Count - 1
+            For i = 0 To dicomdirlist_temp.Count - 1
                 WriteLog("Pack " & i & " start")
                 ' The first folder creates the archive and later folders append to it.
                 szr.CompressionMode = If(i = 0, CompressionMode.Create, CompressionMode.Append)
                 szr.TempFolderPath = IO.Path.GetTempPath
                 szr.ArchiveFormat = OutArchiveFormat.SevenZip
-                szr.CompressDirectory(IO.Path.GetDirectoryName(dicomdiirlist_temp.Item(i)), path7z)
-                filelist_temp.Remove(dicomdiirlist_temp.Item(i))
+                szr.CompressDirectory(IO.Path.GetDirectoryName(dicomdirlist_temp.Item(i)), path7z)
+                filelist_temp.Remove(dicomdirlist_temp.Item(i))
                 namelist_temp.Remove(names_temp.Item(i))
                 WriteLog("Pack " & i & " ok")
             Next
@@ -284,7 +284,7 @@ Public Class NHI_CAB_LIB
                 WriteLog("PackFiles start")
                 ' Files are appended after any DICOM folders. With no folders they create the
                 ' archive.
-                szr.CompressionMode = If(dicomdiirlist_temp.Count > 0, CompressionMode.Append, CompressionMode.Create)
+                szr.CompressionMode = If(dicomdirlist_temp.Count > 0, CompressionMode.Append, CompressionMode.Create)
                 szr.ArchiveFormat = OutArchiveFormat.SevenZip
                 szr.CompressFiles(path7z, filelist_array)
                 WriteLog("PackFiles ok")
@@ -334,7 +334,7 @@ Public Class NHI_CAB_LIB
     ''' <summary>
     ''' Single-file upload accepts only these exchange formats, not the document and image list.
     ''' </summary>
-    Private Function checkExtension2(fileName As String) As Boolean
+    Private Function checkFileUploadExtension(fileName As String) As Boolean
         Dim fileE As String = IO.Path.GetExtension(fileName).ToUpper
         Dim ELst() As String = {".XML", ".CAB", ".ATT", ".DCF", ".EMR"}
 
