@@ -106,7 +106,7 @@ Public Class PipeClient
             mHandle = New SafeFileHandle(NativeMethods.CreateFile(FullName, _
                NativeMethods.PipeAccessRights.GenericRead Or NativeMethods.PipeAccessRights.GenericWrite, _
                NativeMethods.PipeShare.Read Or NativeMethods.PipeShare.Write, 0, _
-               NativeMethods.PipeCreationDisposition.OpenExisting, 1073741824, 0), True)
+               NativeMethods.PipeCreationDisposition.OpenExisting, NativeMethods.FILE_FLAG_OVERLAPPED, 0), True)
 
             If mHandle.IsInvalid Then
                 Me.ThrowUnknownException("CreateFile") 'This wasn't a documented error return

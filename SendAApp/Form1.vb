@@ -2,10 +2,10 @@ Imports NHI_EII_DLLLib
 Public Class Form1
     Declare Sub Sleep Lib "Kernel32.dll" (ByVal Interval As Long)
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim strD2, strResult As String
+        Dim strRequest, strResult As String
         Dim intI, intJ As Integer
         Dim bytes(1024) As [Byte]
-        Dim BackStart() As String
+        Dim strFields() As String
         ' Requests go to the local loopback service on TCP port 11000.
         Dim lstIP As System.Net.IPHostEntry = System.Net.Dns.Resolve("127.0.0.1")
         Dim ipAddr As System.Net.IPAddress = lstIP.AddressList(0)
@@ -31,16 +31,16 @@ Public Class Form1
         data = System.Text.Encoding.ASCII.GetBytes("RD")
         intI = sender1.Send(data)
         intJ = sender1.Receive(bytes)
-        strD2 = New String(System.Text.Encoding.ASCII.GetString(bytes, 0, intJ))
+        strRequest = System.Text.Encoding.ASCII.GetString(bytes, 0, intJ)
 
         ' Reply fields are split on "|": field 0 is the command, and the fields after it are
         ' arguments. SEND reads fields 1 to 3, DOWNLOAD reads 1 to 4 and GET reads 1.
-        BackStart = strD2.Split("|")
-        If BackStart(0) = "SEND" Then
+        strFields = strRequest.Split("|")
+        If strFields(0) = "SEND" Then
             ' SEND needs an existing file in field 1 and a non-empty field 2. If either fails, the
             ' fixed error text is sent instead.
-            If System.IO.File.Exists(BackStart(1)) And BackStart(2) <> "" Then
-                strResult = NHI.NHI_SendA(BackStart(1), BackStart(2), BackStart(3), "", CType(337, NHI_EII_DLLLib.NHI_OpMethod))
+            If System.IO.File.Exists(strFields(1)) And strFields(2) <> "" Then
+                strResult = NHI.NHI_SendA(strFields(1), strFields(2), strFields(3), "", CType(337, NHI_EII_DLLLib.NHI_OpMethod))
                 ' Results go back as UTF-16 (Encoding.Unicode), although the request used ASCII.
                 Dim accept As Byte() = System.Text.Encoding.Unicode.GetBytes(strResult)
                 intI = sender1.Send(accept)
@@ -49,9 +49,9 @@ Public Class Form1
                 intI = sender1.Send(accept)
             End If
         End If
-        If BackStart(0) = "DOWNLOAD" Then
-            If System.IO.File.Exists(BackStart(1)) And BackStart(2) <> "" Then
-                strResult = NHI.NHI_Download(BackStart(1), BackStart(2), BackStart(3), BackStart(4), "", CType(337, NHI_EII_DLLLib.NHI_OpMethod))
+        If strFields(0) = "DOWNLOAD" Then
+            If System.IO.File.Exists(strFields(1)) And strFields(2) <> "" Then
+                strResult = NHI.NHI_Download(strFields(1), strFields(2), strFields(3), strFields(4), "", CType(337, NHI_EII_DLLLib.NHI_OpMethod))
                 Dim accept As Byte() = System.Text.Encoding.Unicode.GetBytes(strResult)
                 intI = sender1.Send(accept)
             Else
@@ -59,8 +59,8 @@ Public Class Form1
                 intI = sender1.Send(accept)
             End If
         End If
-        If BackStart(0) = "GET" Then
-            strResult = NHI.NHI_Get(BackStart(1))
+        If strFields(0) = "GET" Then
+            strResult = NHI.NHI_Get(strFields(1))
             Dim accept As Byte() = System.Text.Encoding.Unicode.GetBytes(strResult)
             intI = sender1.Send(accept)
         End If

@@ -100,8 +100,8 @@ Public Class PipeClient
         If NativeMethods.WaitNamedPipe(mFullName, TimeOut) <> 0 Then
             Me.mHandle = New SafeFileHandle(NativeMethods.CreateFile(Me.FullName, _
                      3, _
-                     3, 0, 3, _
-                     &H40000000, 0), True)
+                     NativeMethods.PipeShare.Read Or NativeMethods.PipeShare.Write, 0, NativeMethods.PipeCreationDisposition.OpenExisting, _
+                     NativeMethods.FILE_FLAG_OVERLAPPED, 0), True)
 
             If Me.mHandle.IsInvalid Then
                 ThrowUnknownException("CreateFile")
@@ -111,12 +111,12 @@ Public Class PipeClient
             End If
         Else
             Dim err As Integer = Marshal.GetLastWin32Error
-            ' Error 2 is reported as a missing pipe and 121 as a timeout. Every other code goes
+            ' A missing pipe and a timeout have their own exceptions. Every other code goes
             ' through ThrowUnknownException.
             Select Case err
-                Case 2
+                Case NativeMethods.Errors.ERROR_FILE_NOT_FOUND
                     Throw New IO.FileNotFoundException("A pipe with the specified name is not open on the target machine.", Me.FullName)
-                Case 121
+                Case NativeMethods.Errors.ERROR_SEM_TIMEOUT
                     Throw New TimeoutException("The connect operation timed out.")
                 Case Else
                     ThrowUnknownException("WaitNamedPipe")

@@ -81,20 +81,20 @@ Implements IDisposable
         Me.mName = name
 
         '// Set the access constant.
-        Dim a As Integer = access
+        Dim openMode As Integer = access
 
-        ' "a" starts as the FileAccess value: Read 1, Write 2 and ReadWrite 3 match the inbound,
+        ' openMode starts as the FileAccess value: Read 1, Write 2 and ReadWrite 3 match the inbound,
         ' outbound and duplex pipe modes. The overlapped flag is needed for BeginConnect.
         If isAsync Then
             '// Set the async flag.
-            a = a Or NativeMethods.FILE_FLAG_OVERLAPPED
+            openMode = openMode Or NativeMethods.FILE_FLAG_OVERLAPPED
         End If
 
         '// Returns the new pipe instance (byte type,
         '// byte read mode, blocking).
         Me.mHandle = New SafeFileHandle(NativeMethods.CreateNamedPipe _
                                                       (Me.FullName, _
-                                                       a, _
+                                                       openMode, _
                                                        0, _
                                                        NativeMethods.PIPE_UNLIMITED_INSTANCES, _
                                                        bufferSize, _
@@ -168,7 +168,7 @@ Implements IDisposable
                                           ao.Overlapped) = 0 Then
             ' LastDllError holds the error from the ConnectNamedPipe call just made.
             Select Case Err.LastDllError
-                Case 997
+                Case NativeMethods.ERROR_IO_PENDING
                     Return ao
                 ' The client connected between creation and this call. The OS does not signal the
                 ' event in this case, so it is set here for a callback's wait, and the result is
