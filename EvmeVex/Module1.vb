@@ -91,7 +91,7 @@ Public Module Module1
         End Try
 
         logfilename = Date.Now.ToString("yyyy-MM-dd") & ".log"
-        Using sw As StreamWriter = New StreamWriter((LogPath & Convert.ToString(logfilename)), True)
+        Using sw As StreamWriter = New StreamWriter((LogPath & logfilename), True)
             If pException <> "" Then
                 sw.WriteLine("get Exception : " & pException)
             End If

@@ -10,14 +10,14 @@ Module OtherMethods
     Public Sub ShowDialog()
         If PF IsNot Nothing AndAlso Not PF.IsDisposed Then Return 'Disallow showing the main form multiple times
 
-        Dim tmp As Boolean = False
+        Dim dgResult As Boolean = False
         PF = New frmMain
 
         PF.ShowDialog()
 
-        tmp = (PF.DialogResult = DialogResult.Abort)
+        dgResult = (PF.DialogResult = DialogResult.Abort)
         PF = Nothing
 
-        If tmp Then Application.Exit()
+        If dgResult Then Application.Exit()
     End Sub
 End Module

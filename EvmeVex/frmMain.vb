@@ -32,7 +32,7 @@ Partial Public Class frmMain
 
         ' The version is compared as a number, and a blank version also triggers the warning.
         If Val(DLL_Version) < 50 Or DLL_Version = "" Then
-            WriteLog("DLL_Version:" + DLL_Version.ToString())
+            WriteLog("DLL_Version:" + DLL_Version)
             MsgBox("檔案 " & CfgFile & " 以及 " & AxCfgFile & " 版本過舊，請進行以下動作：" & vbCrLf & "(1)暫停傳送服務" & vbCrLf & "(2)把這兩個檔案刪除或改名" & vbCrLf & "(3)關閉本程式，再重新啟動！" & vbCrLf & "(4)點選系統設定-->讀卡機設定,重新設定COM port！")
         End If
 
@@ -47,7 +47,7 @@ Partial Public Class frmMain
         pauseFlag = False
 
         ComboBox1.Items.Clear()
-        Dim tmp As Object
+        Dim comxDir As Object
 
         For i = 1 To 60
             ComboBox1.Items.Add(Format(i, ""))
@@ -59,8 +59,8 @@ Partial Public Class frmMain
         ' COMX1 to COMX9 are offered only when their folder exists under C:\NHI\SAM. Ports 1 to 15
         ' are always listed.
         For i = 1 To 9
-            tmp = "C:\NHI\SAM\COMX" & Format(i, "")
-            If System.IO.Directory.Exists(tmp) Then
+            comxDir = "C:\NHI\SAM\COMX" & Format(i, "")
+            If System.IO.Directory.Exists(comxDir) Then
                 ComboBox2.Items.Add("COMX" & Format(i, ""))
             End If
         Next
@@ -90,7 +90,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StopServiceButton.Click
+    Private Sub StopServiceButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StopServiceButton.Click
         WriteLog("StopNHIEIIService")
         Try
             Dim sc As New System.ServiceProcess.ServiceController("NHIEIIService")
@@ -134,7 +134,7 @@ Partial Public Class frmMain
         Dim SendStr, CommandMsg As String
         Dim objs As System.Windows.Forms.DataGridViewSelectedRowCollection
         Dim obj As System.Windows.Forms.DataGridViewRow
-        Dim Process As Process
+        Dim proc As Process
 
         ' Delete, Insert and F7 act only while the view is paused and a row is selected. Esc is
         ' checked only when not paused, so it can pause but never resume.
@@ -142,7 +142,7 @@ Partial Public Class frmMain
             If DataMain.SelectedRows.Count > 0 Then
 
                 '-------------------------------------
-                If e.KeyCode = 46 And e.Shift = False Then 'keycode=46 是 delete
+                If e.KeyCode = Keys.Delete And e.Shift = False Then
                     objs = DataMain.SelectedRows
                     obj = objs(0)
                     ' JobId is read by column index, so moving or inserting grid columns before
@@ -179,7 +179,7 @@ Partial Public Class frmMain
 
 
                 '-------------------------------------
-                If e.KeyCode = 45 And e.Shift = False Then  'keycode=45 是 Insert
+                If e.KeyCode = Keys.Insert And e.Shift = False Then
                     objs = DataMain.SelectedRows
                     obj = objs(0)
                     CommandMsg = obj.Cells(5).Value 'cells(5) 是 JobId
@@ -213,7 +213,7 @@ Partial Public Class frmMain
 
 
                 '-------------------------------------
-                If e.KeyCode = 118 And e.Shift = False Then  'keycode=118 是 F7
+                If e.KeyCode = Keys.F7 And e.Shift = False Then
                     objs = DataMain.SelectedRows
                     obj = objs(0)
                     CommandMsg = obj.Cells(5).Value 'cells(5) 是 JobId
@@ -239,12 +239,9 @@ Partial Public Class frmMain
                                 ' rows take 2 s or more. Only the first SendAApp process found is
                                 ' killed per job.
                                 Thread.Sleep(500)
-                                ' The local named Process shadows the type. GetProcesses is
-                                ' shared, so calling it through the unassigned variable still
-                                ' works.
-                                For Each Process In Process.GetProcesses()
-                                    If Process.ProcessName = "SendAApp" Then
-                                        Process.Kill()
+                                For Each proc In Process.GetProcesses()
+                                    If proc.ProcessName = "SendAApp" Then
+                                        proc.Kill()
                                         Exit For
                                     End If
                                 Next
@@ -260,7 +257,7 @@ Partial Public Class frmMain
 
             End If
         Else
-            If e.KeyCode = 27 And e.Shift = False Then
+            If e.KeyCode = Keys.Escape And e.Shift = False Then
                 If pauseFlag = False Then
                     Button2.Text = "畫面繼續"
                     pauseFlag = True
@@ -326,12 +323,12 @@ Partial Public Class frmMain
                 Dim di As New DirectoryInfo("C:\NHI\SAM\" & COM_Port)
                 ' Files and subfolders are both counted, so the folder must hold exactly one entry
                 ' of any kind.
-                Dim cou2 As Long = di.GetFileSystemInfos().Count() '包括資料夾
-                If cou2 < 1 Then
+                Dim entryCount As Long = di.GetFileSystemInfos().Count() '包括資料夾
+                If entryCount < 1 Then
                     MsgBox(COM_Port & "目錄內無SAM檔！" & vbCrLf & "請把SAM檔放在目錄內。", , "COMX選取錯誤")
                     Exit Sub
                 End If
-                If cou2 > 1 Then
+                If entryCount > 1 Then
                     MsgBox(COM_Port & "目錄內有SAM檔以外的檔案！" & vbCrLf & "請把SAM以外的檔案刪除或搬走。", , "COMX選取錯誤")
                     Exit Sub
                 End If
@@ -433,7 +430,7 @@ L1:     MsgBox("Reader.dll檔案選取錯誤，無法變更讀卡機設定！", 
         End Try
     End Sub
 
-    Private Sub Button3_Click_1(sender As System.Object, e As System.EventArgs) Handles Button3.Click
+    Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
         Dim proc As New Process()
         proc.StartInfo = New ProcessStartInfo("notepad.exe", TextBox3.Text)
         proc.Start()
