@@ -134,8 +134,8 @@ Partial Public Class frmMain
     Public b12500state As Boolean '12500 上載狀態
     Public b12600state As Boolean '12600 上載狀態
     Public pauseFlag As Boolean '暫停傳送中的上載旗號
-    Dim Thread1 As Thread 'Thread 要執行的事項 for daemon
-    Dim Thread2 As Thread
+    Dim ProbeThread As Thread 'Thread 要執行的事項 for daemon
+    Dim PollThread As Thread
     Private view As DataView
     Private SID As Integer
     Public CommMessage As String

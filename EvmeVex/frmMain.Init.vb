@@ -16,7 +16,7 @@ Partial Public Class frmMain
     Private source1 As BindingSource = New BindingSource()
     Private CallDataBindToDataGrid As MethodInvoker = New MethodInvoker(AddressOf DataBindToDataGrid)
 
-    Private Property P As PipeListener = New PipeListener("mPipe", 1024)
+    Private Property PipeServer As PipeListener = New PipeListener("mPipe", 1024)
     Private mServerClients As List(Of Stream) = New List(Of Stream)
     Private RootPath As Object = "C:\NHI\NHIEII"
     Private mdbPath As Object = "C:\NHI\NHIEII\NHI_EII\"
@@ -26,11 +26,9 @@ Partial Public Class frmMain
     Private Sub JobInitial()
 
         Dim dataView1 As DataView
-        Dim ConnSrc As String
         Dim logFileInfo As FileInfo
         Try
             opMonitorIndex = 0
-            ConnSrc = Me.ConnSrc
             ' The late-bound ADO connection is only used for DoUpdateJOBSTATUS_DESC. It is closed
             ' before the first Fill, and that Fill joins nhi_eii_jobstatus_desc.
             cConn = CreateObject("ADODB.Connection")
@@ -109,16 +107,16 @@ Partial Public Class frmMain
             DataExp_Button14.Visible = False
             ' The threads start only after the grid and connection strings are set, and never if
             ' an earlier step threw.
-            Thread1 = New Thread(New ThreadStart(AddressOf ThreadChkProc))
-            Thread2 = New Thread(New ThreadStart(AddressOf ThreadChkProc1))
-            Thread1.Start()
-            Thread2.Start()
+            ProbeThread = New Thread(New ThreadStart(AddressOf ThreadChkProc))
+            PollThread = New Thread(New ThreadStart(AddressOf ThreadPollProc))
+            ProbeThread.Start()
+            PollThread.Start()
 
             DataMain.Refresh()
             dataView1 = Nothing
         Catch ex As Exception
-            WriteLog(ex.Message.ToString)
-            MsgBox(ex.Message.ToString)
+            WriteLog(ex.Message)
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -175,8 +173,8 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' End stops the whole process. Thread1 and Thread2 are started as foreground threads and would
-    ''' otherwise keep it alive.
+    ''' End stops the whole process. ProbeThread and PollThread are started as foreground threads and
+    ''' would otherwise keep it alive.
     ''' </summary>
     Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         WriteLog("EII_View frmMain_FormClosed")

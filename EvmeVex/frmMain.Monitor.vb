@@ -19,7 +19,6 @@ Partial Public Class frmMain
     ''' "D:\b") becomes &lt;NHI_EII&gt;&lt;UploadPath&gt;D:\b&lt;/UploadPath&gt;&lt;/NHI_EII&gt;.
     ''' </summary>
     Public Function WriteTagtoBuff(ByVal Tag As String, ByVal WriteVal As String) As String
-        Dim buff As String
         Dim TagBegin As String, TagEnd As String
         Dim MinLen As Integer, RepeatPos As Integer
 
@@ -30,8 +29,7 @@ Partial Public Class frmMain
         RepeatPos = FileBuffer.IndexOf(TagBegin)
         If RepeatPos < 0 Then
             MinLen = FileBuffer.IndexOf("</NHI_EII>")
-            buff = FileBuffer.Substring(0, MinLen) + TagBegin + WriteVal + TagEnd + FileBuffer.Substring(MinLen)
-            FileBuffer = buff
+            FileBuffer = FileBuffer.Substring(0, MinLen) + TagBegin + WriteVal + TagEnd + FileBuffer.Substring(MinLen)
         Else
             MinLen = FileBuffer.IndexOf(TagEnd)
             ' An end tag at index 0 is treated the same as a missing one.
@@ -39,8 +37,7 @@ Partial Public Class frmMain
                 Return TagEnd
             End If
             RepeatPos += TagBegin.Length
-            buff = FileBuffer.Substring(0, RepeatPos) + WriteVal + FileBuffer.Substring(MinLen)
-            FileBuffer = buff
+            FileBuffer = FileBuffer.Substring(0, RepeatPos) + WriteVal + FileBuffer.Substring(MinLen)
         End If
         Return ""
     End Function
@@ -225,7 +222,7 @@ Partial Public Class frmMain
 
         Dim drive As System.IO.DriveInfo = My.Computer.FileSystem.GetDriveInfo("C:\")
         Dim total As Double = drive.TotalFreeSpace
-        Dim total1 As Double = total
+        Dim freeBytes As Double = total
         Dim unit As String
 
         ' Units are decimal: 1 G is 1,000,000,000 bytes.
@@ -256,7 +253,7 @@ Partial Public Class frmMain
         End If
         ' Example: 12,345,678,901 free bytes shows as 12.346 G Bytes, while 900 bytes stays whole
         ' as 900 Bytes.
-        If total1 > 1000 Then
+        If freeBytes > 1000 Then
             total = Math.Round(total, 3)
         Else
             total = Math.Round(total, 0)
@@ -392,10 +389,8 @@ Partial Public Class frmMain
 
     End Sub
 
-    Public Sub ThreadChkProc1()
-        Dim HostIP As String, ConnStr As String
+    Public Sub ThreadPollProc()
         Dim SortStr As String
-        HostIP = Me.HostIP
 
         Dim Ex As Exception
 
@@ -421,7 +416,6 @@ Poll:
                 '----Monitor Select2------------------------------------
                 If (pauseFlag = False) Then
 
-                    ConnStr = Me.ConnSrc
                     ds = New DataSet
                     tables = ds.Tables
 

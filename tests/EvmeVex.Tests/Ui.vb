@@ -55,7 +55,7 @@ Public Module Ui
         Return Run(Function()
                        Dim main As New EvmeVex.frmMain
                        main.Show()
-                       For Each name As String In {"Thread1", "Thread2"}
+                       For Each name As String In {"ProbeThread", "PollThread"}
                            CType(GetType(EvmeVex.frmMain).GetField(name, Hidden).GetValue(main), Thread).IsBackground = True
                        Next
                        Return main
