@@ -24,49 +24,48 @@ Partial Public Class frmMain
     ''' goes back to the caller, and so does a failed copy, after the counts are shown.
     ''' </summary>
     Private Sub Rebuild_mdb_job(ByVal SrcName As String, ByVal DestName As String)
-        Dim newConnn As New ADODB.Connection
-        Dim oldConnn As New ADODB.Connection
+        Dim newConn As New ADODB.Connection
+        Dim oldConn As New ADODB.Connection
         Dim OLDJOB_M As New ADODB.Recordset
         Dim OLDJOB_D As New ADODB.Recordset
-        Dim Cmdo As New ADODB.Command
-        Dim Cmdm As New ADODB.Command
-        Dim Cmdn As New ADODB.Command
-        Dim Cmdj As New ADODB.Command
-        Dim dbs_selectM, dbs_selectD, JOBID, EIICODE, JOBSTATUS, JOBTYPE, BackFileName, dbs_insert, logDT, datasize, datagsize As String
+        Dim insertDetailCmd As New ADODB.Command
+        Dim selectDetailCmd As New ADODB.Command
+        Dim insertJobCmd As New ADODB.Command
+        Dim selectJobCmd As New ADODB.Command
+        Dim dbs_selectM, dbs_selectD, JOBID, dbs_insert, uploadsize, uploadgsize As String
         Dim CreateDT, updateDT As Date
-        Dim sAPNAME, APID, sPackname, sHospID, sSAMID, sTypeCODE As String
         Dim RUNDT As Date
         Dim logdetailDT As Date
-        Dim dataG_size, data_size, logstatus, remark As String
+        Dim dataG_size, data_size As String
         Dim oldPath, newPath, InsertDB As String
-        Dim ODCount, MDCount As Int32
+        Dim jobCount, detailCount As Int32
         Dim copyError As Exception = Nothing
 
         'Build SQL CMD String for OLD.MDB
         oldPath = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & SrcName
         newPath = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DestName
         WriteLog("Rebuild_mdb_job from " & SrcName & " to" & DestName)
-        oldConnn.ConnectionString = oldPath
-        oldConnn.Open()
-        newConnn.ConnectionString = newPath
+        oldConn.ConnectionString = oldPath
+        oldConn.Open()
+        newConn.ConnectionString = newPath
         Try
-            newConnn.Open()
+            newConn.Open()
         Catch
-            oldConnn.Close()
+            oldConn.Close()
             Throw
         End Try
-        Cmdj.ActiveConnection = oldConnn
-        Cmdm.ActiveConnection = oldConnn
-        Cmdn.ActiveConnection = newConnn
-        Cmdo.ActiveConnection = newConnn
-        MDCount = 0
-        ODCount = 0
+        selectJobCmd.ActiveConnection = oldConn
+        selectDetailCmd.ActiveConnection = oldConn
+        insertJobCmd.ActiveConnection = newConn
+        insertDetailCmd.ActiveConnection = newConn
+        detailCount = 0
+        jobCount = 0
         Try
             ' A null UPLOADSIZE or UPLOADGSIZE becomes 0 because the values are written unquoted
             ' into the INSERT below; so do the detail sizes.
             dbs_selectM = "SELECT JOBID,EIICODE,JOBSTATUS,JOBTYPE,BackFileName,RUNDT,APNAME,USERID,CREATEDT,UPDATEDT,IIf(IsNull(UPLOADSIZE),0,UPLOADSIZE),IIf(IsNull(UPLOADGSIZE),0,UPLOADGSIZE),sPackName,sHospID,sSAMID,sTypeCode FROM NHI_EII_LOG_M where JobStatus<>'A99'"
-            Cmdj.CommandText = dbs_selectM
-            OLDJOB_M = Cmdj.Execute()
+            selectJobCmd.CommandText = dbs_selectM
+            OLDJOB_M = selectJobCmd.Execute()
             While Not OLDJOB_M.EOF
                 JOBID = OLDJOB_M.Fields(0).Value
                 ' These three columns are assigned to Date variables, so a null in any of them
@@ -74,8 +73,8 @@ Partial Public Class frmMain
                 RUNDT = OLDJOB_M.Fields(5).Value
                 CreateDT = OLDJOB_M.Fields(8).Value
                 updateDT = OLDJOB_M.Fields(9).Value
-                datasize = OLDJOB_M.Fields(10).Value.ToString
-                datagsize = OLDJOB_M.Fields(11).Value.ToString
+                uploadsize = OLDJOB_M.Fields(10).Value.ToString
+                uploadgsize = OLDJOB_M.Fields(11).Value.ToString
                 dbs_insert = "INSERT INTO NHI_EII_LOG_M (JOBID,EIICODE,JOBSTATUS,JOBTYPE,BackFileName,RUNDT,APNAME,USERID,CREATEDT,UPDATEDT,UPLOADSIZE,UPLOADGSIZE,sPackName,sHospID,sSAMID,sTypeCode) VALUES ( '" & SqlText(OLDJOB_M.Fields(0).Value) & "','" & SqlText(OLDJOB_M.Fields(1).Value) & "','" & SqlText(OLDJOB_M.Fields(2).Value) & "','" & SqlText(OLDJOB_M.Fields(3).Value) & "','" & SqlText(OLDJOB_M.Fields(4).Value) & "','"
                 ' Every date column in both tables is written with the same yyyy/MM/dd HH:mm:ss
                 ' text inside quotes.
@@ -84,25 +83,25 @@ Partial Public Class frmMain
                 dbs_insert = dbs_insert & updateDT.ToString("yyyy/MM/dd HH:mm:ss") & "',"
                 ' The two sizes go into the statement without quotes, so they must be numeric
                 ' text.
-                dbs_insert = dbs_insert & datasize & ","
-                dbs_insert = dbs_insert & datagsize & ",'"
+                dbs_insert = dbs_insert & uploadsize & ","
+                dbs_insert = dbs_insert & uploadgsize & ",'"
                 dbs_insert = dbs_insert & SqlText(OLDJOB_M.Fields(12).Value) & "','" & SqlText(OLDJOB_M.Fields(13).Value) & "','" & SqlText(OLDJOB_M.Fields(14).Value) & "','" & SqlText(OLDJOB_M.Fields(15).Value) & "')"
-                Cmdn.CommandText = dbs_insert
-                Cmdn.Execute()
-                ODCount = ODCount + 1
+                insertJobCmd.CommandText = dbs_insert
+                insertJobCmd.Execute()
+                jobCount = jobCount + 1
                 ' The detail rows are read through a second command on the old connection while
                 ' the master recordset is still open.
                 dbs_selectD = "SELECT JOBID,JOBSTATUS,LOGDT,IIf(IsNull(DATASIZE),0,DATASIZE),IIf(IsNull(DATAGSIZE),0,DATAGSIZE),REMARK FROM NHI_EII_LOG_D WHERE JOBID = '" & SqlText(JOBID) & "'"
-                Cmdm.CommandText = dbs_selectD
-                OLDJOB_D = Cmdm.Execute()
+                selectDetailCmd.CommandText = dbs_selectD
+                OLDJOB_D = selectDetailCmd.Execute()
                 While Not OLDJOB_D.EOF
                     logdetailDT = OLDJOB_D.Fields(2).Value
                     data_size = OLDJOB_D.Fields(3).Value.ToString
                     dataG_size = OLDJOB_D.Fields(4).Value.ToString
                     InsertDB = "INSERT INTO NHI_EII_LOG_D (JOBID,JOBSTATUS,LOGDT,DATASIZE,DATAGSIZE,REMARK) VALUES ('" & SqlText(OLDJOB_D.Fields(0).Value) & "','" & SqlText(OLDJOB_D.Fields(1).Value) & "','" & logdetailDT.ToString("yyyy/MM/dd HH:mm:ss") & "'," & data_size & "," & dataG_size & ",'" & SqlText(OLDJOB_D.Fields(5).Value) & "')"
-                    Cmdo.CommandText = InsertDB
-                    Cmdo.Execute()
-                    MDCount = MDCount + 1
+                    insertDetailCmd.CommandText = InsertDB
+                    insertDetailCmd.Execute()
+                    detailCount = detailCount + 1
                     OLDJOB_D.MoveNext()
                 End While
                 OLDJOB_D.Close()
@@ -115,12 +114,12 @@ Partial Public Class frmMain
             WriteLog(ex.ToString)
             copyError = ex
         End Try
-        WriteLog("Rebuild_mdb_job NHI_EII_LOG_M:" & ODCount.ToString & ", NHI_EII_LOG_D:" & MDCount.ToString)
-        MsgBox("重置資料庫，從備份檔" & SrcName & "轉換到" & DestName & "。主要資料:" & ODCount.ToString & "筆，Detail:" & MDCount.ToString & "筆。")
-        oldConnn.Close()
-        oldConnn = Nothing
-        newConnn.Close()
-        newConnn = Nothing
+        WriteLog("Rebuild_mdb_job NHI_EII_LOG_M:" & jobCount.ToString & ", NHI_EII_LOG_D:" & detailCount.ToString)
+        MsgBox("重置資料庫，從備份檔" & SrcName & "轉換到" & DestName & "。主要資料:" & jobCount.ToString & "筆，Detail:" & detailCount.ToString & "筆。")
+        oldConn.Close()
+        oldConn = Nothing
+        newConn.Close()
+        newConn = Nothing
         If copyError IsNot Nothing Then Throw copyError
     End Sub
 

@@ -121,19 +121,19 @@ Partial Public Class frmMain
         Dim TempDir As String
         Dim isRestartService As Boolean
         Dim Temp_WINDIR As String
-        Dim service3 As Object
+        Dim service As Object
         isRestartService = False
         Temp_WINDIR = Environment.GetEnvironmentVariable("WINDIR")
         TempDir = Temp_WINDIR & "\TEMP\"
 
         Try
-            service3 = New ServiceProcess.ServiceController("NHIEIIService")
+            service = New ServiceProcess.ServiceController("NHIEIIService")
 
             ' The service is stopped only if it was running, and the flag restarts it after the
             ' Try even when archiving failed.
-            If service3.Status = ServiceProcess.ServiceControllerStatus.Running Then
+            If service.Status = ServiceProcess.ServiceControllerStatus.Running Then
                 isRestartService = True
-                service3.Stop()
+                service.Stop()
                 ' Stop does not wait for the service to halt; this pause gives it time to release
                 ' its files.
                 System.Threading.Thread.Sleep(2000)
@@ -180,21 +180,21 @@ Partial Public Class frmMain
                 DD = nowDate.ToString("dd")
 
                 LogFilePath = "C:\NHI\NHIEII\NHI_EII\" & "NHIEII_" & YY & MM & DD & ".log"
-                Dim NHIEIIDir As New System.IO.FileInfo(LogFilePath)
-                System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                Dim logFile As New System.IO.FileInfo(LogFilePath)
+                System.IO.File.Copy(LogFilePath, TargetDir & logFile.Name, True)
 
                 LogFilePath = "C:\NHI\NHIEII\NHI_EII\" & YY & MM & DD & "_NHIEII.log"
 
                 If File.Exists(LogFilePath) Then
-                    NHIEIIDir = New System.IO.FileInfo(LogFilePath)
-                    System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                    logFile = New System.IO.FileInfo(LogFilePath)
+                    System.IO.File.Copy(LogFilePath, TargetDir & logFile.Name, True)
                 End If
 
                 LogFilePath = "C:\NHI\NHIEII\" & YY & "-" & MM & "-" & DD & ".log"
 
                 If File.Exists(LogFilePath) Then
-                    NHIEIIDir = New System.IO.FileInfo(LogFilePath)
-                    System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                    logFile = New System.IO.FileInfo(LogFilePath)
+                    System.IO.File.Copy(LogFilePath, TargetDir & logFile.Name, True)
                 End If
 
                 TempDir = Temp_WINDIR & "\TEMP\"
@@ -206,32 +206,32 @@ Partial Public Class frmMain
                     LogFilePath = TempDir & "ZALDELIN_EII_PROC_" & yearNum & MM & DD & ".log"
                 End If
                 If File.Exists(LogFilePath) Then
-                    NHIEIIDir = New System.IO.FileInfo(LogFilePath)
-                    System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                    logFile = New System.IO.FileInfo(LogFilePath)
+                    System.IO.File.Copy(LogFilePath, TargetDir & logFile.Name, True)
                 End If
 
                 LogFilePath = TempDir & "ZALDELIN_EII_GEN_" & YY & MM & DD & ".log"
                 If File.Exists(LogFilePath) Then
-                    NHIEIIDir = New System.IO.FileInfo(LogFilePath)
-                    System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                    logFile = New System.IO.FileInfo(LogFilePath)
+                    System.IO.File.Copy(LogFilePath, TargetDir & logFile.Name, True)
                 End If
 
                 LogFilePath = TempDir & "ZALDELIN_EII_TRACE_" & yearNum & MM & DD & ".log"
                 If File.Exists(LogFilePath) Then
-                    NHIEIIDir = New System.IO.FileInfo(LogFilePath)
-                    System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                    logFile = New System.IO.FileInfo(LogFilePath)
+                    System.IO.File.Copy(LogFilePath, TargetDir & logFile.Name, True)
                 End If
 
                 LogFilePath = TempDir & "NHIEIIService.err." & YY & MM & DD & ".log"
                 If File.Exists(LogFilePath) Then
-                    NHIEIIDir = New System.IO.FileInfo(LogFilePath)
-                    System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                    logFile = New System.IO.FileInfo(LogFilePath)
+                    System.IO.File.Copy(LogFilePath, TargetDir & logFile.Name, True)
                 End If
 
                 LogFilePath = TempDir & "EII_COMX_" & YY & MM & DD & ".log"
                 If File.Exists(LogFilePath) Then
-                    NHIEIIDir = New System.IO.FileInfo(LogFilePath)
-                    System.IO.File.Copy(LogFilePath, TargetDir & NHIEIIDir.Name, True)
+                    logFile = New System.IO.FileInfo(LogFilePath)
+                    System.IO.File.Copy(LogFilePath, TargetDir & logFile.Name, True)
                 End If
 
                 nowDate = nowDate.AddDays(-1)
@@ -239,12 +239,12 @@ Partial Public Class frmMain
 SearchLog:
 
             LogFilePath = "C:\NHI\NHIEII\NHI_EII\" & "NHI_AX_Config" & ".XML"
-            Dim AXNHIConDir As New System.IO.FileInfo(LogFilePath)
-            System.IO.File.Copy(LogFilePath, TargetDir & AXNHIConDir.Name, True)
+            Dim configFile As New System.IO.FileInfo(LogFilePath)
+            System.IO.File.Copy(LogFilePath, TargetDir & configFile.Name, True)
 
             LogFilePath = "C:\NHI\NHIEII\NHI_EII\NHI_Config" & ".XML"
-            AXNHIConDir = New System.IO.FileInfo(LogFilePath)
-            System.IO.File.Copy(LogFilePath, TargetDir & AXNHIConDir.Name, True)
+            configFile = New System.IO.FileInfo(LogFilePath)
+            System.IO.File.Copy(LogFilePath, TargetDir & configFile.Name, True)
 
             ArchiveCMDStr = """C:\NHI\NHIEII\ArchiveFolder.vbs"" """ & ZipTarget & """ """ & TargetDir & """"
             LogFilePath = ArchiveCMDStr
@@ -271,8 +271,8 @@ SearchLog:
             WriteLog(LogFilePath & "," & ex.ToString())
         End Try
         If isRestartService = True Then
-            service3 = New ServiceProcess.ServiceController("NHIEIIService")
-            service3.start()
+            service = New ServiceProcess.ServiceController("NHIEIIService")
+            service.start()
         End If
     End Sub
 
@@ -286,8 +286,7 @@ SearchLog:
         ' Length above 3 keeps Substring(0, 4) in range.
         If 3 < JobIDStrLen Then
             If JobIDTextBox.Text.Substring(0, 4) = "NHI_" Then
-                Dim JobIDStr As String = "GET|" & JobIDTextBox.Text
-                CommMessage = JobIDStr
+                CommMessage = "GET|" & JobIDTextBox.Text
 
                 ' The reply replaces the user's input in the text box.
                 ret = GetRetFrmProcess("SendA", CommMessage)
@@ -341,7 +340,7 @@ SearchLog:
         System.Threading.Thread.Sleep(500)
     End Sub
 
-    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataExp_Button14.Click
+    Private Sub DataExp_Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataExp_Button14.Click
         Dim filecount As Integer = 0
         Dim showDt As DataTable
         Dim column As DataColumn
@@ -371,13 +370,13 @@ SearchLog:
             ' Index 1 binds midnight today and index 2 midnight seven days ago; any other index
             ' binds nothing, so sSQL must then have no placeholder.
             If opMonitorIndex = 1 Then
-                Dim thirtyDaysAgo As New DateTime(Now.Year, Now.Month, Now.Day)
-                da2.SelectCommand.Parameters.AddWithValue("?", thirtyDaysAgo)
+                Dim fromDate As New DateTime(Now.Year, Now.Month, Now.Day)
+                da2.SelectCommand.Parameters.AddWithValue("?", fromDate)
             End If
 
             If opMonitorIndex = 2 Then
-                Dim thirtyDaysAgo As New DateTime(DateAdd("d", -7, Now).Year, DateAdd("d", -7, Now).Month, DateAdd("d", -7, Now).Day)
-                da2.SelectCommand.Parameters.AddWithValue("?", thirtyDaysAgo)
+                Dim fromDate As New DateTime(DateAdd("d", -7, Now).Year, DateAdd("d", -7, Now).Month, DateAdd("d", -7, Now).Day)
+                da2.SelectCommand.Parameters.AddWithValue("?", fromDate)
             End If
 
 
@@ -417,7 +416,7 @@ SearchLog:
 
     End Sub
 
-    Private Sub Button14_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
+    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         Dim NHI_EII_DLLLibPtr As New NHI_EII_DLLLib.NHI_EII
         Dim ret As String
         ret = NHI_EII_DLLLibPtr.EIIServiceStart()
