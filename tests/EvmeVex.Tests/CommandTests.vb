@@ -1,6 +1,6 @@
 Imports Xunit
 
-''' <summary>E4, E11, E13: the job commands of the paused grid, GetButton and the component buttons.</summary>
+''' <summary>The job commands of the paused grid, GetButton and the component buttons.</summary>
 Public Class CommandTests
     Public Sub New()
         WorkFolder.LayOut()

@@ -2,7 +2,7 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>E2, E3, E5: the main window's load, job monitor and connection probes.</summary>
+''' <summary>The main window's load, job monitor and connection probes.</summary>
 Public Class MonitorTests
     Public Sub New()
         WorkFolder.LayOut()

@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports Xunit
 
-''' <summary>E8 reader settings (Button6, Button7, ComboBox2) and E10 database reset (Button18).</summary>
+''' <summary>Reader settings (Button6, Button7, ComboBox2) and database reset (Button18).</summary>
 Public Class SettingsTests
     Public Sub New()
         WorkFolder.LayOut()

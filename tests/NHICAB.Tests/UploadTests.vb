@@ -2,7 +2,7 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>NHI_CAB_LIB's jobs N1–N4 as a COM caller runs them: created by CreateObject.</summary>
+''' <summary>NHI_CAB_LIB's uploads as a COM caller runs them: created by CreateObject.</summary>
 Public Class UploadTests
     Private ReadOnly cab As Object
     Private ReadOnly source As String
